@@ -1,0 +1,17 @@
+Public Class FormDatCustomerCare
+
+    Private Sub Label1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+    End Sub
+
+    Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' This handles Click despite its name, so any click on the text opens a new support mail.
+    ''' </summary>
+    Private Sub rtCustomerCare_TextChanged(sender As Object, e As EventArgs) Handles rtCustomerCare.Click
+        System.Diagnostics.Process.Start("mailto:support@helpdesk.example")
+    End Sub
+End Class
