@@ -44,7 +44,7 @@ Partial Class BradalinMainForm
     Friend WithEvents menuItemGroupPictureZoom As ToolStripMenuItem
     Friend WithEvents menuCbPictureZoom As ToolStripComboBox
     Friend WithEvents menuItemSelectDataLanguage As ToolStripMenuItem
-    Friend WithEvents textRescueCardId As Global.dorsario.dorsario.RescueCardIdTextBox
+    Friend WithEvents textRescueCardId As Global.dorsario.RescueCardIdTextBox
     Friend WithEvents menuItemDataUpdateSettings As ToolStripMenuItem
     Friend WithEvents menuItemHelpDoc As ToolStripMenuItem
     Friend WithEvents UpdatePictureBox2 As PictureBox

@@ -34,7 +34,7 @@ Partial Public Class BradalinMainForm
 
         AddHandler Application.ApplicationExit, AddressOf GarbageCollection
 
-        Dim activationData As Entities.activateApplicationResponseType = Nothing
+        Dim activationData As activateApplicationResponseType = Nothing
 
         'clientdatabase resource
         Dim serviceStatusMessage As String = ""
@@ -290,7 +290,7 @@ Partial Public Class BradalinMainForm
 
 
     Public Sub updateDatCustomerOptionalValues()
-        Dim activationData As Entities.activateApplicationResponseType
+        Dim activationData As activateApplicationResponseType
         activationData = mSettingsManager.getClientActivationData()
 
         ' Stored in the same "dd.MM.yyyy HH:mm:ss" format as the last-update setting.
@@ -578,6 +578,13 @@ Partial Public Class BradalinMainForm
         End If
 
         utility.Util.writeToLog(Util.logMessageAction.LEAVE, "")
+    End Sub
+
+    ''' <summary>
+    ''' Runs when the application exits: stops the client service so its port is released.
+    ''' </summary>
+    Private Sub GarbageCollection(ByVal sender As Object, ByVal e As EventArgs)
+        clientservices.BradalinClientServiceHost.stopService()
     End Sub
 
 End Class

@@ -663,4 +663,15 @@ Partial Public Class BradalinMainForm
 
 #End Region
 
+	''' <summary>
+	''' Accepts a server certificate the system trusts, and otherwise only the certificate that ships
+	''' with the program.
+	''' </summary>
+	Private Function ValidateServerCertificate(ByVal sender As Object, ByVal certificate As X509Certificate, ByVal chain As X509Chain, ByVal sslPolicyErrors As SslPolicyErrors) As Boolean
+		If sslPolicyErrors = SslPolicyErrors.None Then
+			Return True
+		End If
+		Return mCertificateHandler.isKnownCertificate(certificate)
+	End Function
+
 End Class

@@ -461,7 +461,7 @@ Partial Public Class BradalinMainForm
 
         ' With nothing selected, the row's code list is used. An empty list matches only code 0.
         If cbMotorAv.SelectedIndex = -1 Then
-            If mAvFilterList.AvRowFilterList(0).j.Count > 0 Then
+            If mAvFilterList.AvRowFilterList(0).avCodeList.Count > 0 Then
                 sqlString += " z.motorAvCode in (" & mAvFilterList.AvRowFilterList(0).GetAsString & ")"
             Else
                 sqlString += " z.motorAvCode = 0"
@@ -473,7 +473,7 @@ Partial Public Class BradalinMainForm
         If mMaxAvFilterIndex >= 1 Then
             If uAvIndex > 0 Then
                 If cbKarosserieAv.SelectedIndex = -1 Then
-                    If mAvFilterList.AvRowFilterList(1).j.Count > 0 Then
+                    If mAvFilterList.AvRowFilterList(1).avCodeList.Count > 0 Then
                         sqlString += " and z.karosserieAvCode in (" & mAvFilterList.AvRowFilterList(1).GetAsString & ")"
                     Else
                         sqlString += " and z.karosserieAvCode = 0"
@@ -487,7 +487,7 @@ Partial Public Class BradalinMainForm
         If mMaxAvFilterIndex >= 2 Then
             If uAvIndex > 1 Then
                 If cbSonstigeAv1.SelectedIndex = -1 Then
-                    If mAvFilterList.AvRowFilterList(2).j.Count > 0 Then
+                    If mAvFilterList.AvRowFilterList(2).avCodeList.Count > 0 Then
                         sqlString += " and z.sonstigeAv1Code in (" & mAvFilterList.AvRowFilterList(2).GetAsString & ")"
                     Else
                         sqlString += " and z.sonstigeAv1Code = 0"
@@ -507,7 +507,7 @@ Partial Public Class BradalinMainForm
             If uAvIndex > 2 Then
 
                 If cbSonstigeAv2.SelectedIndex = -1 Then
-                    If mAvFilterList.AvRowFilterList(3).j.Count > 0 Then
+                    If mAvFilterList.AvRowFilterList(3).avCodeList.Count > 0 Then
                         sqlString += " and z.sonstigeAv2Code in (" & mAvFilterList.AvRowFilterList(3).GetAsString & ")"
                     Else
                         sqlString += " and z.sonstigeAv2Code = 0"
@@ -570,7 +570,7 @@ Partial Public Class BradalinMainForm
             filterRow = False
         ElseIf uAvRowIndex > 1 Then
             filterRow = True
-        ElseIf mAvFilterList.AvRowFilterList(uAvRowIndex).j.Count > 0 Then
+        ElseIf mAvFilterList.AvRowFilterList(uAvRowIndex).avCodeList.Count > 0 Then
             filterRow = True
         Else
             filterRow = False
@@ -588,7 +588,7 @@ Partial Public Class BradalinMainForm
             filterRowIncludeAll = True
         ElseIf mDorsarioDataList.Count = 1 Then
             filterRowIncludeAll = True
-        ElseIf mAvFilterList.AvRowFilterList(uAvRowIndex).j.Count = 0 Then
+        ElseIf mAvFilterList.AvRowFilterList(uAvRowIndex).avCodeList.Count = 0 Then
             filterRowIncludeAll = True
         Else
             filterRowIncludeAll = False

@@ -709,4 +709,36 @@ Partial Public Class BradalinMainForm
 
     End Sub
 
+    ''' <summary>
+    ''' Deletes the files matching uPattern in uDirectory and returns how many of them could not be
+    ''' deleted. A directory that does not exist has nothing to clean.
+    ''' </summary>
+    Private Function cleanUnNecessaryFiles(ByVal uDirectory As String, ByVal uPattern As String) As Integer
+        Dim lFailed As Integer = 0
+        If Not System.IO.Directory.Exists(uDirectory) Then
+            Return 0
+        End If
+        For Each lFile As String In System.IO.Directory.GetFiles(uDirectory, uPattern)
+            Try
+                System.IO.File.Delete(lFile)
+            Catch ex As Exception
+                lFailed += 1
+            End Try
+        Next
+        Return lFailed
+    End Function
+
+    ''' <summary>
+    ''' Asks the user in the main window whether a client service request may be answered. It is
+    ''' called on the service's thread, so the question runs on the window's thread.
+    ''' </summary>
+    Public Function ShowUserConfirmationDialog(ByVal clientLanguage As String) As Boolean
+        If InvokeRequired Then
+            Return CBool(Invoke(New Func(Of String, Boolean)(AddressOf ShowUserConfirmationDialog), clientLanguage))
+        End If
+        Dim lQuestion As String = mClientDatabase.GetNotificationText(clientLanguage, "ClientServiceQuestion")
+        Dim lTitle As String = mClientDatabase.GetNotificationText(clientLanguage, "ClientServiceTitle")
+        Return MessageBox.Show(Me, lQuestion, lTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes
+    End Function
+
 End Class

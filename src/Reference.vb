@@ -632,3 +632,337 @@ Public Class vehicleAndRescueSheetDataType
     <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
     Public rescueSheetID As String
 End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class baseRequestType
+    
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class baseResponseType
+    
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class getVehicleDataResponseType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public responseStatus As responseStatusType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute("vehicleData", Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public vehicleData() As vehicleDataType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute("vinData", Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public vinData() As vinDataType
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class vehicleDataType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public fuelCategory As Integer
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public fuelName As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public fuelType As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="date")>  _
+    Public startDate As Date
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="date")>  _
+    Public endtDate As Date
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public kbaKeyType As kbaKeyType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public vin As String
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class vinDataType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public datECode As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute("vehicleColour", Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public vehicleColour() As String
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class kbaKeyType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public hsn As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public tsn As String
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class licenceType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public countryCode As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public licenceNumber As String
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class vinType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public vin As String
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class vehicleKeyType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public licence As licenceType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public hsnTsn As kbaKeyType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public vin As vinType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="date")>  _
+    Public startDate As Date
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="date")>  _
+    Public endDate As Date
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class customerRightType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public rightid As Integer
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="date")>  _
+    Public validfrom As Date
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="date")>  _
+    Public validuntil As Date
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class keyValueType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public key As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public value As String
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class activateApplicationRequestType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public clientActivationKey As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public datCustomerNumber As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public clientIsoLangCode As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public clientIdentificationKey As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public userData As userDataType
+End Class
+
+''' <summary>
+''' Without lastUpdateSpecified the server lists every file (full update); with it, only the
+''' files changed since lastUpdate (delta update).
+''' </summary>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class updateDorsarioDataRequestType
+    Inherits baseRequestType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public clientData As registeredClientDataType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public lastUpdate As Date
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+    Public lastUpdateSpecified As Boolean
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class updateDorsarioDataResponseType
+    Inherits baseResponseType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public responseStatus As responseStatusType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute("fileList", Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public fileList() As basicFileListType
+End Class
+
+''' <summary>
+''' One file the client has to fetch: fileType is "database", "pdf" or "image", md5 the
+''' lower-case hex MD5 of the content.
+''' </summary>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class basicFileListType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public fileType As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public fileName As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public fileSize As Long
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public md5 As String
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class downloadDorsarioDataRequestType
+    Inherits baseRequestType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public clientData As registeredClientDataType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public fileType As String
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public fileName As String
+End Class
+
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://service.dorsario.example/")>  _
+Public Class downloadDorsarioDataResponseType
+    Inherits baseResponseType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+    Public responseStatus As responseStatusType
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="base64Binary")>  _
+    Public fileContent() As Byte
+End Class

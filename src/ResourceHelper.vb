@@ -31,7 +31,7 @@ Public Class ResourceHelper
     ''' String.Format runs only when at least one parameter is given, so a message without
     ''' parameters may contain literal braces.
     ''' </summary>
-    Public Shared Function formatMessage(ByVal uMessage As String, Optional ByVal uMessageParams() As String = Nothing) As String
+    Public Shared Function formatMessage(ByVal uMessage As String, ByVal ParamArray uMessageParams() As String) As String
         If uMessage Is Nothing Then
             Return ""
         ElseIf uMessage = "" Then

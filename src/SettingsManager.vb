@@ -309,7 +309,7 @@ Public Class SettingsManager
 
         End Select
 
-        Dim lProxyCredentials As DorsarioSettings.ProxyCredentials = lProxyConfiguration.proxyUserAuthentication
+        Dim lProxyCredentials As DorsarioSettings.ProxyUserAuthentication = lProxyConfiguration.proxyUserAuthentication
         Dim lProxyCredentialType As DorsarioSettings.ProxyCredentialType = lProxyCredentials.proxyUserAuthenticationType
         lProxy.Credentials = Nothing
 
@@ -615,7 +615,7 @@ Public Class SettingsManager
 
         ' Whitespace-only names are rejected like empty ones.
         If uDatabaseFile.Trim.Equals("") Then
-            Throw New exceptions.InvalidConfigurationException(ResourceHelper.getMessage("InvalidConfigurationException_empty_client_db", "dorsario.db"))
+            Throw New exceptions.InvalidConfigurationException(ResourceHelper.getMessage("InvalidConfigurationException_empty_client_db", New String() {"dorsario.db"}))
         End If
 
         ' Accepted if the file exists as given, inside dataDir, or inside the full path of

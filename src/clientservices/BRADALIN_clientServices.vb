@@ -394,9 +394,9 @@ Class BradalinClientServiceHost
         Dim uri As String = String.Empty
 
         ' Ermitteln des NT Accounts der Anwendung
-        Dim sid = New Security.Principal.SecurityIdentifier("S-1-1-0")
+        Dim sid = New System.Security.Principal.SecurityIdentifier("S-1-1-0")
         ' The name translated from the SID is used as the user of the URL reservation.
-        ntAccount = sid.Translate(GetType(Security.Principal.NTAccount)).ToString
+        ntAccount = sid.Translate(GetType(System.Security.Principal.NTAccount)).ToString
 
         ' Erstellen der benötigten URI zur Portfreigabe
         uri = "http add urlacl url=http://+:" + uPort + "/BradalinClientServices user=\\" + ntAccount + " listen=yes"

@@ -1,6 +1,5 @@
 Imports System.Reflection
 
-Namespace dorsario
 Module ProgramInformation
 
     ''' <summary>
@@ -11,4 +10,3 @@ Module ProgramInformation
     Public Const ClientBuildTime As String = ""
 
 End Module
-End Namespace

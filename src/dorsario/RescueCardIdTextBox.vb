@@ -2,7 +2,6 @@ Option Explicit On
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 
-Namespace dorsario
 ''' <summary>
 ''' Entry box for an ID in three digit groups at positions 0-1, 3-5 and 7-10, separated at 2 and 6
 ''' (11 characters).
@@ -217,4 +216,3 @@ Friend Class RescueCardIdTextBox
     End Structure
 
 End Class
-End Namespace

@@ -23,10 +23,10 @@ Public Class BaseException
         StackTraceMessage = Environment.StackTrace
         ' MessageParameterList must be set before init runs, because the message is formatted from
         ' it here.
-        MessageText = utility.ResourceHelper.getMessage(utility.ResourceHelper.ResourceType.message, ExceptionClass, MessageParameterList)
-        MessageTitle = utility.ResourceHelper.getMessage(utility.ResourceHelper.ResourceType.title, ExceptionClass, Nothing)
+        MessageText = ResourceHelper.getMessage(ResourceHelper.ResourceType.message, ExceptionClass, MessageParameterList)
+        MessageTitle = ResourceHelper.getMessage(ResourceHelper.ResourceType.title, ExceptionClass, Nothing)
         If (StackTrace IsNot Nothing) Then
-            MessageText += vbCrLf & vbCrLf & utility.ResourceHelper.getMessage(utility.ResourceHelper.ResourceType.message, "exception_errordetail", New String() {StackTrace})
+            MessageText += vbCrLf & vbCrLf & ResourceHelper.getMessage(ResourceHelper.ResourceType.message, "exception_errordetail", New String() {StackTrace})
         End If
     End Sub
 

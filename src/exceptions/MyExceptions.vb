@@ -8,7 +8,7 @@ Namespace exceptions
 Public Class ApplicationRegistrationException
     Inherits BaseException
 
-    Public Sub New(uMessageParameterList() As String)
+    Public Sub New(ParamArray uMessageParameterList() As String)
         MyBase.New(uMessageParameterList)
     End Sub
 End Class
@@ -16,7 +16,7 @@ End Class
 Public Class DatabaseException
     Inherits BaseException
 
-    Public Sub New(uMessageParameterList() As String)
+    Public Sub New(ParamArray uMessageParameterList() As String)
         MyBase.New(uMessageParameterList)
     End Sub
 End Class
@@ -33,7 +33,7 @@ End Class
 Public Class UnknownException
     Inherits BaseException
 
-    Public Sub New(uMessageParameterList() As String)
+    Public Sub New(ParamArray uMessageParameterList() As String)
         MyBase.New(uMessageParameterList)
     End Sub
 End Class
@@ -320,14 +320,14 @@ End Class
 Public Class ServerErrorException
     Inherits Exception
 
-    Private _value As String : Private _responseStatus As datConstants.responseStatusType
+    Private _value As String : Private _responseStatus As responseStatusType
 
-    Public Sub New(uResponseStatus As datConstants.responseStatusType, uValue As String)
+    Public Sub New(uResponseStatus As responseStatusType, uValue As String)
         _responseStatus = uResponseStatus
         _value = uValue
     End Sub
 
-    Public Function getResponseStatus() As datConstants.responseStatusType
+    Public Function getResponseStatus() As responseStatusType
         Return _responseStatus
     End Function
 
