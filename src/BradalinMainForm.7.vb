@@ -551,7 +551,7 @@ Partial Public Class BradalinMainForm
 	<STAThread()>
 	Public Shared Sub Main()
 		Application.EnableVisualStyles()
-		Application.Run(New BradalinMainForm())
+		Application.Run(My.Forms.BradalinMainForm)
 	End Sub
 
 #End Region
