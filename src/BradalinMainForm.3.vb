@@ -284,8 +284,22 @@ Partial Public Class BradalinMainForm
 
     End Sub
 
+    ''' <summary>
+    ''' Asks for a new registration when the stored registration of this installation or of the
+    ''' customer has ended, and ends the program. Without a registration the start has
+    ''' already shown its hint.
+    ''' </summary>
     Private Sub CheckLicenseValidity()
-
+        Dim activationData As activateApplicationResponseType = mSettingsManager.getClientActivationData()
+        If activationData Is Nothing Then
+            Exit Sub
+        End If
+        If (activationData.clientInstallationData IsNot Nothing AndAlso activationData.clientInstallationData.validUntilSpecified AndAlso activationData.clientInstallationData.validUntil < Date.Today) _
+            Or (activationData.datCustomer IsNot Nothing AndAlso activationData.datCustomer.validUntilSpecified AndAlso activationData.datCustomer.validUntil < Date.Today) Then
+            FormReregistrationPopUp.ShowDialog()
+            ' Closing the popup any other way than by its OK ends the program as well.
+            Application.Exit()
+        End If
     End Sub
 
 

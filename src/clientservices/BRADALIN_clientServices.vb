@@ -125,7 +125,7 @@ Class BradalinClientService
 
                 ' Bestätigung durch den Benutzer
                 If ClientDB.UserInteractionRequired(searchType) Then
-                    If Not My.Forms.BradalinMainForm.ShowUserConfirmationDialog(clientLanguage) Then
+                    If Not BradalinMainForm.DorsarioMainForm.ShowUserConfirmationDialog(clientLanguage) Then
                         Dim confirmStatus As Array = {"50000", "True", "1", "True", String.Empty, ClientDB.GetNotificationText(clientLanguage, "ClientServiceMessages")}
                         response.responseStatus = responseStatus
                         response.responseStatus.status = SetStatusCodeAndMessage(confirmStatus)
