@@ -1,0 +1,91 @@
+Imports System.Threading
+Imports System.Windows.Forms
+
+''' <summary>
+''' The program as its user starts it: BradalinMainForm.Main on a thread of its own, in the
+''' prepared working folder, on the test display. Tests act on the window through OnWindow, on
+''' the window's thread.
+''' </summary>
+Public Class MainWindowFixture
+	Implements IDisposable
+
+	Public ReadOnly Window As dorsario.BradalinMainForm
+	Private mThread As Thread
+
+	Public Sub New()
+		EnsureDisplay()
+		PrepareProgramFolder()
+		mThread = New Thread(AddressOf dorsario.BradalinMainForm.Main)
+		mThread.SetApartmentState(ApartmentState.STA)
+		mThread.IsBackground = True
+		mThread.Start()
+		Window = WaitFor(Function() If(dorsario.BradalinMainForm.DorsarioMainForm IsNot Nothing AndAlso dorsario.BradalinMainForm.DorsarioMainForm.Visible, dorsario.BradalinMainForm.DorsarioMainForm, Nothing), 60)
+		Assert.NotNull(Window)
+	End Sub
+
+	Public Function OnWindow(Of T)(ByVal uAction As Func(Of T)) As T
+		Return CType(Window.Invoke(uAction), T)
+	End Function
+
+	Public Sub OnWindow(ByVal uAction As Action)
+		Window.Invoke(uAction)
+	End Sub
+
+	''' <summary>
+	''' Waits until uCondition gives a value other than Nothing, at most uSeconds.
+	''' </summary>
+	Public Shared Function WaitFor(Of T As Class)(ByVal uCondition As Func(Of T), Optional ByVal uSeconds As Integer = 10) As T
+		Dim lEnd As Date = Now.AddSeconds(uSeconds)
+		While Now < lEnd
+			Dim lValue As T = Nothing
+			Try
+				lValue = uCondition()
+			Catch
+			End Try
+			If lValue IsNot Nothing Then Return lValue
+			Thread.Sleep(100)
+		End While
+		Return Nothing
+	End Function
+
+	''' <summary>
+	''' Waits for an open form other than the main window with a button of the given text and
+	''' clicks it: answers a message box or a dialog the way its user does. Returns the form's text.
+	''' </summary>
+	Public Function Answer(ByVal uButtonText As String, Optional ByVal uSeconds As Integer = 10) As String
+		Dim lButton As Button = WaitFor(Function() OnWindow(Function() FindButton(uButtonText)), uSeconds)
+		Assert.True(lButton IsNot Nothing, "no dialog with a button '" & uButtonText & "'")
+		Return OnWindow(Function()
+							Dim lText As String = lButton.FindForm().Text
+							lButton.PerformClick()
+							Return lText
+						End Function)
+	End Function
+
+	Private Function FindButton(ByVal uText As String) As Button
+		For Each lForm As Form In Application.OpenForms
+			If lForm IsNot Window AndAlso lForm.Visible Then
+				Dim lButton As Button = FindButtonIn(lForm, uText)
+				If lButton IsNot Nothing Then Return lButton
+			End If
+		Next
+		Return Nothing
+	End Function
+
+	Private Shared Function FindButtonIn(ByVal uParent As Control, ByVal uText As String) As Button
+		For Each lControl As Control In uParent.Controls
+			If TypeOf lControl Is Button AndAlso lControl.Text.Replace("&", "") = uText Then Return CType(lControl, Button)
+			Dim lFound As Button = FindButtonIn(lControl, uText)
+			If lFound IsNot Nothing Then Return lFound
+		Next
+		Return Nothing
+	End Function
+
+	Public Sub Dispose() Implements IDisposable.Dispose
+	End Sub
+End Class
+
+<CollectionDefinition("main window")>
+Public Class MainWindowCollection
+	Implements ICollectionFixture(Of MainWindowFixture)
+End Class

@@ -1,0 +1,101 @@
+Imports System.Data.SQLite
+Imports System.Diagnostics
+Imports System.Threading
+Imports System.Xml.Serialization
+
+''' <summary>
+''' What the program finds on a user's machine: settings.xml, data/ and update/ beside dorsario.exe
+''' (the test output folder), the sample data set, the stand-ins on PATH, and a display with a
+''' window manager.
+''' </summary>
+Public Module TestEnvironment
+	Public ReadOnly ProgramDir As String = Path.GetDirectoryName(GetType(dorsario.SettingsManager).Assembly.Location)
+	Public ReadOnly RepositoryRoot As String = FindRepositoryRoot()
+	Private mDisplayProcesses As New List(Of Process)
+
+	Private Function FindRepositoryRoot() As String
+		Dim lDir As String = ProgramDir
+		While Not File.Exists(Path.Combine(lDir, "src", "schema.sql"))
+			lDir = Path.GetDirectoryName(lDir)
+		End While
+		Return lDir
+	End Function
+
+	''' <summary>
+	''' Builds a data folder from src/schema.sql and the sample data set, as make-data.sh does.
+	''' </summary>
+	Public Sub MakeDataFolder(ByVal uTarget As String)
+		Dim lSample As String = Path.Combine(RepositoryRoot, "stubs", "sampledata")
+		If Directory.Exists(uTarget) Then Directory.Delete(uTarget, True)
+		Directory.CreateDirectory(Path.Combine(uTarget, "pdf"))
+		Directory.CreateDirectory(Path.Combine(uTarget, "image"))
+		Using lConnection As New SQLiteConnection("Data Source=" & Path.Combine(uTarget, "dorsario.db"))
+			lConnection.Open()
+			Using lCommand As New SQLiteCommand(File.ReadAllText(Path.Combine(RepositoryRoot, "src", "schema.sql")) & File.ReadAllText(Path.Combine(lSample, "sampledata.sql")), lConnection)
+				lCommand.ExecuteNonQuery()
+			End Using
+		End Using
+		For Each lFolder In {"pdf", "image"}
+			For Each lFile In Directory.GetFiles(Path.Combine(lSample, lFolder))
+				File.Copy(lFile, Path.Combine(uTarget, lFolder, Path.GetFileName(lFile)))
+			Next
+		Next
+		For Each lFile In Directory.GetFiles(Path.Combine(lSample, "docs"))
+			File.Copy(lFile, Path.Combine(uTarget, Path.GetFileName(lFile)))
+		Next
+	End Sub
+
+	''' <summary>
+	''' Writes settings.xml beside the program with the program's own settings class, after
+	''' uChange has set what a test needs. The last update is recent and OK, so the start asks
+	''' nothing.
+	''' </summary>
+	Public Sub WriteSettings(Optional ByVal uChange As Action(Of dorsario.DorsarioSettings) = Nothing)
+		Dim lSettings As New dorsario.DorsarioSettings
+		lSettings.clientSettings.lastUpdate = Now.ToString("dd.MM.yyyy HH:mm:ss")
+		lSettings.clientSettings.updateStatus = "OK"
+		If uChange IsNot Nothing Then uChange(lSettings)
+		Using lStream As Stream = File.Create(Path.Combine(ProgramDir, "settings.xml"))
+			Dim lSerializer As New XmlSerializer(GetType(dorsario.DorsarioSettings))
+			lSerializer.Serialize(lStream, lSettings)
+		End Using
+	End Sub
+
+	''' <summary>
+	''' The program's working folder: settings.xml, data/ with the sample data, update/.
+	''' </summary>
+	Public Sub PrepareProgramFolder(Optional ByVal uChange As Action(Of dorsario.DorsarioSettings) = Nothing)
+		MakeDataFolder(Path.Combine(ProgramDir, "data"))
+		Directory.CreateDirectory(Path.Combine(ProgramDir, "update"))
+		WriteSettings(uChange)
+		Directory.SetCurrentDirectory(ProgramDir)
+	End Sub
+
+	''' <summary>
+	''' Starts Xvfb with openbox once for the test run and points DISPLAY at it; the stand-ins
+	''' of stubs/bin come first on PATH.
+	''' </summary>
+	Public Sub EnsureDisplay()
+		SyncLock mDisplayProcesses
+			If mDisplayProcesses.Count > 0 Then Exit Sub
+			Environment.SetEnvironmentVariable("PATH", Path.Combine(RepositoryRoot, "stubs", "bin") & ":" & Environment.GetEnvironmentVariable("PATH"))
+			Dim lDisplay As Integer = 70
+			While File.Exists("/tmp/.X11-unix/X" & lDisplay) OrElse File.Exists("/tmp/.X" & lDisplay & "-lock")
+				lDisplay += 1
+			End While
+			mDisplayProcesses.Add(Process.Start(New ProcessStartInfo("Xvfb", ":" & lDisplay & " -screen 0 1280x1024x24") With {.UseShellExecute = False}))
+			For i As Integer = 1 To 100
+				If File.Exists("/tmp/.X11-unix/X" & lDisplay) Then Exit For
+				Thread.Sleep(100)
+			Next
+			Environment.SetEnvironmentVariable("DISPLAY", ":" & lDisplay)
+			mDisplayProcesses.Add(Process.Start(New ProcessStartInfo("openbox") With {.UseShellExecute = False}))
+			Thread.Sleep(500)
+			AddHandler AppDomain.CurrentDomain.ProcessExit, Sub()
+																For Each lProcess In mDisplayProcesses
+																	Try : lProcess.Kill() : Catch : End Try
+																Next
+															End Sub
+		End SyncLock
+	End Sub
+End Module
