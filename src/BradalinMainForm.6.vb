@@ -283,7 +283,7 @@ Partial Public Class BradalinMainForm
                 Dim vehicleImagingSearchPicturePath As String
                 Dim vehicleImage As Bitmap
                 For vehicleImagingSearchIndex As Integer = 0 To fm_ro_lfnrViewOrder_List.Count - 1
-                    vehicleImagingSearchPicturePath = vehiclePicturesFolder & "\" & fm_ro_lfnrViewOrder_List.Item(vehicleImagingSearchIndex)
+                    vehicleImagingSearchPicturePath = System.IO.Path.Combine(vehiclePicturesFolder, fm_ro_lfnrViewOrder_List.Item(vehicleImagingSearchIndex))
                     utility.Util.writeToLog(utility.Util.logMessageAction.LOG, "Picture File: '" & vehicleImagingSearchPicturePath & "'")
                     Try
                         If File.Exists(vehicleImagingSearchPicturePath) Then

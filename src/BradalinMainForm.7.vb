@@ -221,9 +221,8 @@ Partial Public Class BradalinMainForm
 		' Initialisiere Automatischen Update timer und lese dazu die konfigurationen.
 		utility.TimerSettings.timerSettings(mSettingsManager, mApplicationSettings, mDorsarioMainForm)
 
-		' The database path is the data directory and the file name joined with a single
-		' backslash.
-		mClientDatabase = mSettingsManager.DatabaseSetting(mDataDirectory & "\" & mDatabaseFilename, mClientDatabase, dataReloadRequired)
+		' The database path is the data directory joined with the file name.
+		mClientDatabase = mSettingsManager.DatabaseSetting(System.IO.Path.Combine(mDataDirectory, mDatabaseFilename), mClientDatabase, dataReloadRequired)
 
 		' The service host receives the database opened just above, so this must stay after
 		' DatabaseSetting. The host is created only when the global setting is enabled.

@@ -394,7 +394,7 @@ Partial Public Class BradalinMainForm
     End Sub
 
     Private Sub DATImInternetToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DATImInternetToolStripMenuItem.Click
-        System.Diagnostics.Process.Start("http://www.manufacturer.example")
+        Util.openWithDesktop("http://www.manufacturer.example")
     End Sub
 
     Private Sub DATKundendienstToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DATKundendienstToolStripMenuItem.Click

@@ -346,7 +346,7 @@ Partial Public Class BradalinMainForm
     ''' matches, and SetLastError lets Marshal.GetLastWin32Error read the cause. CharSet.Auto
     ''' resolves to the Unicode entry point on Windows NT based systems.
     ''' </summary>
-    <System.Runtime.InteropServices.DllImport("USER32.DLL", CharSet:=System.Runtime.InteropServices.CharSet.Auto, SetLastError:=True)> Public Shared Function FindWindow(<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.VBByRefStr)> ByRef lpClassName As String, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.VBByRefStr)> ByRef lpWindowName As String) As IntPtr
+    <System.Runtime.InteropServices.DllImport("USER32.DLL", CharSet:=System.Runtime.InteropServices.CharSet.Auto, SetLastError:=True)> Public Shared Function FindWindow(ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
 
     End Function
 

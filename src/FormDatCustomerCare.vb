@@ -12,6 +12,6 @@ Public Class FormDatCustomerCare
     ''' This handles Click despite its name, so any click on the text opens a new support mail.
     ''' </summary>
     Private Sub rtCustomerCare_TextChanged(sender As Object, e As EventArgs) Handles rtCustomerCare.Click
-        System.Diagnostics.Process.Start("mailto:support@helpdesk.example")
+        utility.Util.openWithDesktop("mailto:support@helpdesk.example")
     End Sub
 End Class

@@ -65,7 +65,7 @@ Class BradalinClientService
                 mSettingsManager.validateDataDir(mDataDirectory, False, True)
                 mDatabaseFilename = mSettingsManager.getSettings().clientSettings.databaseFile
                 mSettingsManager.validateDatabaseFile(mDatabaseFilename, False)
-                ClientDB = mSettingsManager.DatabaseSetting(mDataDirectory + "\" + mDatabaseFilename, ClientDB, True)
+                ClientDB = mSettingsManager.DatabaseSetting(System.IO.Path.Combine(mDataDirectory, mDatabaseFilename), ClientDB, True)
 
                 ' Suche über HSN / TSN
                 If bradalinBasicVehicleIdentificationDataRequest.vehicleKey.hsnTsn IsNot Nothing And bradalinBasicVehicleIdentificationDataRequest.vehicleKey.vin Is Nothing Then

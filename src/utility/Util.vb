@@ -97,7 +97,7 @@ Namespace utility
                 If Not System.IO.File.Exists(uPdfFileame) Then
                     Throw New Exceptions.BradalinFileNotFoundException(uPdfFileame)
                 End If
-                Process.Start(uPdfFileame)
+                openWithDesktop(uPdfFileame)
                 ' Logged only after Process.Start returned without throwing.
                 writeToLog(logMessageAction.OPENPDF, "'" & uPdfFileame & "'")
             Catch ex As Exceptions.BradalinFileNotFoundException
@@ -110,6 +110,19 @@ Namespace utility
                     Throw e
                 End If
             End Try
+        End Sub
+
+        ''' <summary>
+        ''' Opens a file, web address or mail address with the program the desktop has for it. Mono
+        ''' on Linux does not hand these to the desktop itself, so there its opener xdg-open gets
+        ''' them, with "\" in a path read as the folder separator.
+        ''' </summary>
+        Public Shared Sub openWithDesktop(ByVal uTarget As String)
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                Process.Start("xdg-open", """" & uTarget.Replace("\"c, "/"c) & """")
+            Else
+                Process.Start(uTarget)
+            End If
         End Sub
 
         ''' <summary>
