@@ -460,6 +460,11 @@ Partial Public Class BradalinMainForm
             isAlreadyStarted = False
         Else
             lProcesses = System.Diagnostics.Process.GetProcessesByName(lSelfProcessName)
+            ' Mono names another instance after its runtime (mono-sgen), not after the program:
+            ' there the instances are the runtime's processes that run this program's file.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                lProcesses = Process.GetProcessesByName("mono-sgen").Where(Function(p) Util.GetProcessExecutablePath(p) = GetType(BradalinMainForm).Assembly.Location).ToArray()
+            End If
             i = -1
             Dim currentProcess As Integer = 0
             Util.writeToLog(Util.logMessageAction.LOG, "number of processes=" & lProcesses.Length)

@@ -157,7 +157,11 @@ Friend Class RescueCardIdTextBox
                     If uCaretPos < 11 Then
                         Me.SelectionStart = uCaretPos
                         Me.SelectionLength = 1
-                        Me.SelectedText = Strings.Right(keyData.ToString, 1)
+                        ' The digit goes into the mask through its text, as Mono's MaskedTextBox
+                        ' drops what is written to SelectedText.
+                        Dim lProvider As MaskedTextProvider = Me.MaskedTextProvider
+                        lProvider.Replace(Strings.Right(keyData.ToString, 1), uCaretPos)
+                        Me.Text = lProvider.ToString(True, True)
                         ' Positions 1 and 5 are followed by a separator, so the next input moves
                         ' to 3 or 7 instead of 2 or 6.
                         If uCaretPos = 1 Or uCaretPos = 5 Then
@@ -184,7 +188,8 @@ Friend Class RescueCardIdTextBox
         CaretPosition = uStartPos
         SelectionStart = uStartPos
         SelectionLength = uLength
-        Dim uText As String = SelectedText.Trim
+        ' Mono gives blanks as prompt characters, Windows as spaces.
+        Dim uText As String = SelectedText.Replace(PromptChar, " "c).Trim
         If uText = "" Then
             uText = "0"
         End If

@@ -427,6 +427,8 @@ Namespace utility
             ' A three-letter extension in a GetFiles pattern also matches longer extensions that
             ' start with it, such as ".pdfx".
             fileInfoList = dirInfo.GetFiles(uPdfFileMidfix + ".pdf")
+            ' In name order, as Windows lists a folder: the callers' sorted lists select by this index.
+            Array.Sort(fileInfoList, Function(a, b) String.Compare(a.Name, b.Name, StringComparison.OrdinalIgnoreCase))
 
             For Each fileInfo As System.IO.FileInfo In fileInfoList
                 ' Every match is at least four characters long (".pdf"), so taking the first two
