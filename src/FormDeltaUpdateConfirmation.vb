@@ -19,6 +19,9 @@ Public Class FormDeltaUpdateConfirmation
         ' Escape also runs this, since btCancel is the form's CancelButton; it ends the whole
         ' application, not only this dialog.
         System.Windows.Forms.Application.Exit()
+        ' Shown from the main window's Load, the dialog's own message loop takes the quit message
+        ' of Exit under Mono; a second one ends the main window's loop as well.
+        System.Windows.Forms.Application.ExitThread()
     End Sub
 
 End Class
