@@ -432,6 +432,11 @@ Class BradalinClientServiceHost
         ' 10 MB = 10 * 1024 * 1024
         mBinding.MaxReceivedMessageSize = 10485760
 
+        ' Requests are answered on threads of their own (Mono does not pass them to the opening
+        ' thread's synchronization context). They take the culture of the thread that opens the
+        ' host, as the settings read by each request need a specific culture.
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = Threading.Thread.CurrentThread.CurrentCulture
+
         ' Any failure while creating or opening the host ends in the empty Catch. The caller
         ' learns nothing, and mServiceHost may hold a host that is not open.
         Try
@@ -441,7 +446,8 @@ Class BradalinClientServiceHost
             Dim smb As New ServiceMetadataBehavior()
             ' Serves the service metadata via HTTP GET at the base address.
             smb.HttpGetEnabled = True
-            smb.MetadataExporter.PolicyVersion = PolicyVersion.Default
+            ' The exporter keeps its default policy version (PolicyVersion.Default); Mono's
+            ' MetadataExporter has no setter for it.
 
             mServiceHost.Description.Behaviors.Add(smb)
 
