@@ -234,6 +234,7 @@ Public Class InvalidActivationKeyException
     Private _value As String
 
     Public Sub New(uValue As String)
+        MyBase.New(uValue)
         _value = uValue
     End Sub
 End Class
@@ -244,6 +245,7 @@ Public Class InvalidDatCustomerNumberException
     Private _value As String
 
     Public Sub New(uValue As String)
+        MyBase.New(uValue)
         _value = uValue
     End Sub
 End Class
