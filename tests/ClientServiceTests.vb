@@ -25,7 +25,7 @@ Public Class ClientServiceTests
 		' Calls on the window's thread run with this thread's culture; the program's is de-DE.
 		CultureInfo.CurrentCulture = New CultureInfo("de-DE")
 		mSettings = CType(GetType(dorsario.BradalinMainForm).GetField("mSettingsManager", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(mWindow.Window), dorsario.SettingsManager)
-		Dim lPort As Integer = FreePort()
+		Dim lPort As Integer = StandInServer.FreePort()
 		mUrl = "http://localhost:" & lPort & "/BradalinClientServices"
 		' As the start does with BradalinClientServices enabled in settings.xml.
 		mWindow.OnWindow(Sub()
@@ -57,22 +57,14 @@ Public Class ClientServiceTests
 
 	<Fact>
 	Public Sub LicencePlateRequestIsAnsweredThroughTheServer()
-		Dim lData As String = Path.Combine(ProgramDir, "servicedata")
-		MakeDataFolder(lData)
-		File.Copy(Path.Combine(RepositoryRoot, "stubs", "sampledata", "plates.tsv"), Path.Combine(lData, "plates.tsv"))
-		Dim lServerPort As Integer = FreePort()
-		Using lServer As Process = StartServer(lServerPort, lData)
-			Try
-				mWindow.OnWindow(Sub()
-									 mSettings.setServerDorsario("http://127.0.0.1:" & lServerPort)
-									 mSettings.getWebServiceAdapter(True)
-								 End Sub)
-				Dim lResult As XElement = Ask("<vehicleKey><licence><countryCode>D</countryCode><licenceNumber>B AB 1234</licenceNumber></licence></vehicleKey><clientLanguage>de</clientLanguage><dataLanguagePriority>de</dataLanguagePriority>")
-				Assert.Equal("SAMPLE00000000045", lResult.Element("vehicleData").Element("vin").Value)
-				Assert.Equal({"01-023-0045"}, lResult.Elements("vehicleAndRescueSheetDataList").Select(Function(e) e.Element("rescueSheetID").Value))
-			Finally
-				lServer.Kill()
-			End Try
+		Using lServer As New StandInServer("servicedata")
+			mWindow.OnWindow(Sub()
+								 mSettings.setServerDorsario(lServer.Url)
+								 mSettings.getWebServiceAdapter(True)
+							 End Sub)
+			Dim lResult As XElement = Ask("<vehicleKey><licence><countryCode>D</countryCode><licenceNumber>B AB 1234</licenceNumber></licence></vehicleKey><clientLanguage>de</clientLanguage><dataLanguagePriority>de</dataLanguagePriority>")
+			Assert.Equal("SAMPLE00000000045", lResult.Element("vehicleData").Element("vin").Value)
+			Assert.Equal({"01-023-0045"}, lResult.Elements("vehicleAndRescueSheetDataList").Select(Function(e) e.Element("rescueSheetID").Value))
 		End Using
 	End Sub
 
@@ -129,27 +121,4 @@ Public Class ClientServiceTests
 			End Using
 		End Using
 	End Sub
-
-	Private Shared Function FreePort() As Integer
-		Dim lListener As New TcpListener(IPAddress.Loopback, 0)
-		lListener.Start()
-		Dim lPort As Integer = CType(lListener.LocalEndpoint, IPEndPoint).Port
-		lListener.Stop()
-		Return lPort
-	End Function
-
-	''' <summary>
-	''' Builds the stand-in server and starts it on uPort for the data folder uData.
-	''' </summary>
-	Private Shared Function StartServer(ByVal uPort As Integer, ByVal uData As String) As Process
-		Dim lProject As String = Path.Combine(RepositoryRoot, "stubs", "server")
-		Using lBuild As Process = Process.Start(New ProcessStartInfo("dotnet", "build -nologo -v q """ & Path.Combine(lProject, "DorsarioServerStub.vbproj") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-			Dim lOutput As String = lBuild.StandardOutput.ReadToEnd()
-			lBuild.WaitForExit()
-			Assert.True(lBuild.ExitCode = 0, lOutput)
-		End Using
-		Dim lServer As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(lProject, "bin", "Debug", "net48", "DorsarioServerStub.exe") & """ " & uPort & " """ & uData & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-		Assert.StartsWith("listening", lServer.StandardOutput.ReadLine())
-		Return lServer
-	End Function
 End Class

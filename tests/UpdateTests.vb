@@ -9,69 +9,6 @@ Imports System.Windows.Forms
 Imports System.Xml.Serialization
 
 ''' <summary>
-''' The stand-in server (stubs/server) on a free loopback port, serving a data folder of its own
-''' built from the sample data set. Its files are dated an hour back, so a delta update asked
-''' for a later date finds only what a test changes.
-''' </summary>
-Friend Class UpdateServer
-	Implements IDisposable
-
-	Public ReadOnly DataFolder As String
-	Public ReadOnly Url As String
-	Private mProcess As Process
-
-	Public Sub New(ByVal uName As String)
-		DataFolder = Path.Combine(ProgramDir, uName)
-		MakeDataFolder(DataFolder)
-		File.Copy(Path.Combine(RepositoryRoot, "stubs", "sampledata", "plates.tsv"), Path.Combine(DataFolder, "plates.tsv"))
-		For Each lFile In Directory.GetFiles(DataFolder, "*", SearchOption.AllDirectories)
-			File.SetLastWriteTime(lFile, Now.AddHours(-1))
-		Next
-
-		Dim lProject As String = Path.Combine(RepositoryRoot, "stubs", "server")
-		Dim lExe As String = Path.Combine(lProject, "bin", "Debug", "net48", "DorsarioServerStub.exe")
-		If Not File.Exists(lExe) Then
-			Process.Start(New ProcessStartInfo("dotnet", "build """ & Path.Combine(lProject, "DorsarioServerStub.vbproj") & """") With {.UseShellExecute = False}).WaitForExit()
-		End If
-		Dim lPort As Integer = FreePort()
-		Url = "http://127.0.0.1:" & lPort
-		mProcess = Process.Start(New ProcessStartInfo("mono", """" & lExe & """ " & lPort & " """ & DataFolder & """") With {.UseShellExecute = False})
-		Assert.NotNull(MainWindowFixture.WaitFor(Function() If(CanConnect(lPort), "", Nothing), 30))
-	End Sub
-
-	''' <summary>
-	''' Writes new content into a file of the server's data folder (now its newest file).
-	''' </summary>
-	Public Sub Change(ByVal uRelativePath As String, ByVal uContent() As Byte)
-		File.WriteAllBytes(Path.Combine(DataFolder, uRelativePath), uContent)
-	End Sub
-
-	Public Shared Function FreePort() As Integer
-		Dim lListener As New TcpListener(IPAddress.Loopback, 0)
-		lListener.Start()
-		Dim lPort As Integer = CType(lListener.LocalEndpoint, IPEndPoint).Port
-		lListener.Stop()
-		Return lPort
-	End Function
-
-	Private Shared Function CanConnect(ByVal uPort As Integer) As Boolean
-		Try
-			Using lClient As New TcpClient("127.0.0.1", uPort)
-				Return True
-			End Using
-		Catch ex As SocketException
-			Return False
-		End Try
-	End Function
-
-	Public Sub Dispose() Implements IDisposable.Dispose
-		If mProcess.HasExited Then Return
-		mProcess.Kill()
-		mProcess.WaitForExit()
-	End Sub
-End Class
-
-''' <summary>
 ''' Shared steps of the update tests: settings, the data folder, the result dialog.
 ''' </summary>
 Friend Module UpdateTestSteps
@@ -172,7 +109,7 @@ Public Class UpdateTests
 
 	<Fact>
 	Public Sub FullUpdateBringsTheServersWholeDataSetAndItsNewVehicle()
-		Using lServer As New UpdateServer("server-full")
+		Using lServer As New StandInServer("server-full")
 			' A maker and vehicle (01-077-0003) that only the server's data holds, with card, legal notice and picture.
 			Using lConnection As New SQLiteConnection("Data Source=" & Path.Combine(lServer.DataFolder, "dorsario.db"))
 				lConnection.Open()
@@ -215,7 +152,7 @@ Public Class UpdateTests
 
 	<Fact>
 	Public Sub DeltaUpdateButtonBringsOnlyTheChangedFile()
-		Using lServer As New UpdateServer("server-delta")
+		Using lServer As New StandInServer("server-delta")
 			UseSettings(mFixture, lServer.Url, Stamp(Now.AddMinutes(-1)))
 			Dim lImage As String = Path.Combine("image", "01-023-0045-front.jpg")
 			Dim lOldImage As String = FileMd5(Path.Combine(DataDir, lImage))
@@ -235,7 +172,7 @@ Public Class UpdateTests
 	<Fact>
 	Public Sub UpdateAgainstAStoppedServerReportsTheFailureAndLeavesTheData()
 		Dim lUrl As String
-		Using lServer As New UpdateServer("server-stopped")
+		Using lServer As New StandInServer("server-stopped")
 			lUrl = lServer.Url
 		End Using
 		Dim lLastUpdate As String = Stamp(Now.AddDays(-3))
@@ -257,7 +194,7 @@ Public Class UpdateTests
 	''' </summary>
 	<Fact>
 	Public Sub DeltaUpdateWithoutAStoredDateFetchesEveryFile()
-		Using lServer As New UpdateServer("server-rules")
+		Using lServer As New StandInServer("server-rules")
 			Dim lCard As String = Path.Combine(DataDir, "pdf", "de-01-023-0045.pdf")
 			File.WriteAllText(lCard, "local copy")
 
@@ -278,8 +215,8 @@ Public Class UpdateTests
 	''' </summary>
 	<Fact>
 	Public Sub DownloadWithAnotherMd5IsKeptAsFailedAndNotUsed()
-		Using lServer As New UpdateServer("server-md5")
-			Dim lRelayPort As Integer = UpdateServer.FreePort()
+		Using lServer As New StandInServer("server-md5")
+			Dim lRelayPort As Integer = StandInServer.FreePort()
 			Dim lRelay As New HttpListener
 			lRelay.Prefixes.Add("http://127.0.0.1:" & lRelayPort & "/")
 			lRelay.Start()
@@ -330,7 +267,7 @@ Public Class UpdateTests
 	''' </summary>
 	<Fact>
 	Public Sub FileThatCannotBeSwappedStaysAndTheDownloadIsKeptAsFailed()
-		Using lServer As New UpdateServer("server-swap")
+		Using lServer As New StandInServer("server-swap")
 			Dim lCard As String = Path.Combine("pdf", "de-01-042-0012.pdf")
 			Dim lOld As String = FileMd5(Path.Combine(DataDir, lCard))
 			Directory.CreateDirectory(Path.Combine(DataDir, lCard & ".old"))
@@ -351,7 +288,7 @@ Public Class UpdateTests
 	''' </summary>
 	<Fact>
 	Public Sub StoredUpdateTypeDecidesWhenTheUpdateRuns()
-		Using lServer As New UpdateServer("server-schedule")
+		Using lServer As New StandInServer("server-schedule")
 			UseSettings(mFixture, lServer.Url, Stamp(Now.AddMinutes(-1)), "application-exit")
 			Dim lStarted As Boolean = False
 			mFixture.OnWindow(Sub() dorsario.utility.TimerSettings.checkUpdateSettings("application-start", lStarted))
@@ -389,7 +326,7 @@ Public Class UpdateStartTests
 	Private ReadOnly mFolder As String = Path.Combine(ProgramDir, "startcopy")
 	Private ReadOnly mCard As String = Path.Combine("pdf", "de-01-023-0046.pdf")
 
-	Private Function StartProgram(ByVal uServer As UpdateServer, ByVal uUpdateType As String, ByVal uLastUpdate As Date) As Process
+	Private Function StartProgram(ByVal uServer As StandInServer, ByVal uUpdateType As String, ByVal uLastUpdate As Date) As Process
 		EnsureDisplay()
 		If Directory.Exists(mFolder) Then Directory.Delete(mFolder, True)
 		Directory.CreateDirectory(Path.Combine(mFolder, "en-GB"))
@@ -444,7 +381,7 @@ Public Class UpdateStartTests
 
 	<Fact>
 	Public Sub UpdateTypeApplicationStartRunsAnUpdateAtTheStart()
-		Using lServer As New UpdateServer("server-start"), lProgram As Process = StartProgram(lServer, "application-start", Now.AddMinutes(-1))
+		Using lServer As New StandInServer("server-start"), lProgram As Process = StartProgram(lServer, "application-start", Now.AddMinutes(-1))
 			Try
 				Assert.True(CardArrives(60))
 			Finally
@@ -465,7 +402,7 @@ Public Class UpdateStartTests
 		EnsureDisplay()
 		' Main windows of other program runs on the display (the tests' own) are left alone.
 		Dim lOtherWindows() As String = WindowIds("BRADALIN")
-		Using lServer As New UpdateServer("server-reminder"), lProgram As Process = StartProgram(lServer, "manual", Now.AddDays(-30))
+		Using lServer As New StandInServer("server-reminder"), lProgram As Process = StartProgram(lServer, "manual", Now.AddDays(-30))
 			Try
 				TypeInto("^Datenaktualisierung$", uKeys)
 				Select Case uButton
