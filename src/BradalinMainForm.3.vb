@@ -139,7 +139,7 @@ Partial Public Class BradalinMainForm
                 'Initialize Delete Dialog set Default Minimum values
                 If String.IsNullOrEmpty(mSettingsManager.getSettings.clientSettings.minDaysToDelete) Then
                     'Initialize Delete Dialog for MergedPdf
-                    Dim folderPath As String = mSettingsManager.getSettings.clientSettings.dataDir & "\MergedPdf"
+                    Dim folderPath As String = IO.Path.Combine(mSettingsManager.getSettings.clientSettings.dataDir, "MergedPdf")
                     If IO.Directory.Exists(folderPath) Then
                         Dim pdfFiles As String() = IO.Directory.GetFiles(folderPath)
                         Dim pdfFile As String
@@ -156,7 +156,7 @@ Partial Public Class BradalinMainForm
                 Else
                     'Initialize minimum save date for MergedPdf
 
-                    Dim folderPath As String = mSettingsManager.getSettings.clientSettings.dataDir & "\MergedPdf"
+                    Dim folderPath As String = IO.Path.Combine(mSettingsManager.getSettings.clientSettings.dataDir, "MergedPdf")
                     ' The string is negated at 191 and converted to a number. For example, "7"
                     ' deletes files last written before midnight seven days ago. A value that is
                     ' not numeric throws into the general Catch, which ends the application.
@@ -297,8 +297,9 @@ Partial Public Class BradalinMainForm
         If (activationData.clientInstallationData IsNot Nothing AndAlso activationData.clientInstallationData.validUntilSpecified AndAlso activationData.clientInstallationData.validUntil < Date.Today) _
             Or (activationData.datCustomer IsNot Nothing AndAlso activationData.datCustomer.validUntilSpecified AndAlso activationData.datCustomer.validUntil < Date.Today) Then
             FormReregistrationPopUp.ShowDialog()
-            ' Closing the popup any other way than by its OK ends the program as well.
-            Application.Exit()
+            ' Closing the popup any other way than by its OK ends the program as well. The check
+            ' runs while the window loads, when Mono does not end the program by Application.Exit.
+            Environment.Exit(0)
         End If
     End Sub
 

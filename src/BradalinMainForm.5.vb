@@ -406,6 +406,9 @@ Partial Public Class BradalinMainForm
             End If
             setToolTipFormSuchbaumCombo(cbHersteller, ttHersteller)
             SuchbaumAuswahl(sbaNoChange, sbaNoChange, sbaIncludeAll, sbaCleanAndLock, sbaCleanAndLock, sbaCleanAndLock, sbaCleanAndLock, False)
+            ' A single main type is selected while the lists are filled, when its own change is
+            ' ignored, so the lists below it are filled here.
+            If cbHaupttyp.Items.Count = 1 Then htIndexChanged()
             VehiclePicturesView(True) 'refresh vehicleImage
             Try
                 fillLegalNoticeList(DirectCast(cbHersteller.Items(cbHersteller.SelectedIndex), Hersteller).getHstCode)

@@ -626,6 +626,9 @@ Partial Public Class BradalinMainForm
         End If
         Dim lBradalinCultureInfo As BradalinCultureInfo = menuCbApplicationLanguage.Items(menuCbApplicationLanguage.SelectedIndex)
         applyApplicationLanguage(mSettingsManager, lBradalinCultureInfo.getCultureString)
+        Dim lUserConfig As DorsarioSettings.UserConfiguration = mSettingsManager.getUserConfiguration()
+        lUserConfig.applicationCulture = New DorsarioSettings.ApplicationCulture(lBradalinCultureInfo.getCulture.TwoLetterISOLanguageName, New Globalization.RegionInfo(lBradalinCultureInfo.getCultureString).TwoLetterISORegionName)
+        saveUserConfiguration(lUserConfig)
 
     End Sub
 
@@ -659,12 +662,12 @@ Partial Public Class BradalinMainForm
             lLanguage = lBradalinCultureInfo.getCultureString.Split("-")(0)
         End If
         ' Six directories with three extensions each give 18 cleanup results.
-        Dim lClientPdfDir As String = mSettingsManager.getSettings.clientSettings.dataDir & "\"
-        Dim lClientPdfDirPdf As String = mSettingsManager.getSettings.clientSettings.dataDir & "\pdf"
-        Dim lClientPdfDirImage As String = mSettingsManager.getSettings.clientSettings.dataDir & "\image"
-        Dim lUpdatePdfDir As String = mSettingsManager.getSettings.clientSettings.updateDir & "\data\pdf"
-        Dim lUpdateDirImage As String = mSettingsManager.getSettings.clientSettings.updateDir & "\data\image"
-        Dim lUpdateDir As String = mSettingsManager.getSettings.clientSettings.updateDir & "\data"
+        Dim lClientPdfDir As String = mSettingsManager.getSettings.clientSettings.dataDir
+        Dim lClientPdfDirPdf As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.dataDir, "pdf")
+        Dim lClientPdfDirImage As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.dataDir, "image")
+        Dim lUpdatePdfDir As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.updateDir, "data", "pdf")
+        Dim lUpdateDirImage As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.updateDir, "data", "image")
+        Dim lUpdateDir As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.updateDir, "data")
 
         Dim directoryList As New List(Of String)
         directoryList.Add(lClientPdfDir)

@@ -45,7 +45,7 @@ Friend Class FormDataLanguagePriority
             Dim ctr As Integer = Me.lbDataPriority.SelectedIndex - 1
             ' From 3: the copy goes to 2, the original shifts to 4 and is removed.
             Me.lbDataPriority.Items.Insert(ctr, Me.lbDataPriority.SelectedItem)
-            Me.lbDataPriority.Items.RemoveAt(Me.lbDataPriority.SelectedIndex)
+            Me.lbDataPriority.Items.RemoveAt(ctr + 2)
             Me.lbDataPriority.SelectedIndex = ctr
         End If
     End Sub

@@ -996,6 +996,9 @@ Public Class SettingsManager
     Public Sub SelectClientDatabase()
         Dim lOpenFileDialog As New OpenFileDialog()
         lOpenFileDialog.Filter = "SQLite (*.db)|*.db"
+        ' The working folder stays where it was, as the Windows dialog leaves it; settings.xml is
+        ' read from there.
+        lOpenFileDialog.RestoreDirectory = True
 
         If lOpenFileDialog.ShowDialog() = DialogResult.OK Then
             DatabaseSetting(lOpenFileDialog.FileName)

@@ -199,7 +199,7 @@ Public Class ServerTests
 			SearchPlate("B AB 1234")
 			Dim lResult As dorsario.FormWebRequestResult = CType(OpenForm(GetType(dorsario.FormWebRequestResult)), dorsario.FormWebRequestResult)
 			Assert.Equal("Wartungsarbeiten", mWindow.OnWindow(Function() lResult.message.Text))
-			mWindow.Answer("OK")
+			mWindow.OnWindow(Sub() lResult.Close())
 		End Using
 
 		' Transport failure: the server is gone.
@@ -256,7 +256,7 @@ Public Class ServerTests
 		Dim lResult As dorsario.FormWebRequestResult = CType(OpenForm(GetType(dorsario.FormWebRequestResult)), dorsario.FormWebRequestResult)
 		Assert.Contains("'1234567'", mWindow.OnWindow(Function() lResult.message.Text))
 		Assert.Contains("activateApplication", mServer.Log)
-		mWindow.Answer("OK")
+		mWindow.OnWindow(Sub() lResult.Close())
 
 		mWindow.Answer("Schließen")
 		Assert.True(lDialog.AsyncWaitHandle.WaitOne(10000))

@@ -48,14 +48,14 @@ Public Module TestEnvironment
 	''' <summary>
 	''' Writes settings.xml beside the program with the program's own settings class, after
 	''' uChange has set what a test needs. The last update is recent and OK, so the start asks
-	''' nothing.
+	''' nothing. uFolder is another program folder than ProgramDir.
 	''' </summary>
-	Public Sub WriteSettings(Optional ByVal uChange As Action(Of dorsario.DorsarioSettings) = Nothing)
+	Public Sub WriteSettings(Optional ByVal uChange As Action(Of dorsario.DorsarioSettings) = Nothing, Optional ByVal uFolder As String = Nothing)
 		Dim lSettings As New dorsario.DorsarioSettings
 		lSettings.clientSettings.lastUpdate = Now.ToString("dd.MM.yyyy HH:mm:ss")
 		lSettings.clientSettings.updateStatus = "OK"
 		If uChange IsNot Nothing Then uChange(lSettings)
-		Using lStream As Stream = File.Create(Path.Combine(ProgramDir, "settings.xml"))
+		Using lStream As Stream = File.Create(Path.Combine(If(uFolder, ProgramDir), "settings.xml"))
 			Dim lSerializer As New XmlSerializer(GetType(dorsario.DorsarioSettings))
 			lSerializer.Serialize(lStream, lSettings)
 		End Using
@@ -79,6 +79,10 @@ Public Module TestEnvironment
 		SyncLock mDisplayProcesses
 			If mDisplayProcesses.Count > 0 Then Exit Sub
 			Environment.SetEnvironmentVariable("PATH", Path.Combine(RepositoryRoot, "stubs", "bin") & ":" & Environment.GetEnvironmentVariable("PATH"))
+			' Without an X input method Mono reads keys with XLookupString; its XIM path crashes
+			' (SIGSEGV in Xutf8LookupString) now and then on the keys that SendKeys sends.
+			Environment.SetEnvironmentVariable("MONO_WINFORMS_XIM_STYLE", "disabled")
+			System.Globalization.CultureInfo.DefaultThreadCurrentCulture = New System.Globalization.CultureInfo("de-DE")
 			Dim lDisplay As Integer = 70
 			While File.Exists("/tmp/.X11-unix/X" & lDisplay) OrElse File.Exists("/tmp/.X" & lDisplay & "-lock")
 				lDisplay += 1
