@@ -626,9 +626,6 @@ Partial Public Class BradalinMainForm
         End If
         Dim lBradalinCultureInfo As BradalinCultureInfo = menuCbApplicationLanguage.Items(menuCbApplicationLanguage.SelectedIndex)
         applyApplicationLanguage(mSettingsManager, lBradalinCultureInfo.getCultureString)
-        Dim lUserConfig As DorsarioSettings.UserConfiguration = mSettingsManager.getUserConfiguration()
-        lUserConfig.applicationCulture = New DorsarioSettings.ApplicationCulture(lBradalinCultureInfo.getCulture.TwoLetterISOLanguageName, New Globalization.RegionInfo(lBradalinCultureInfo.getCultureString).TwoLetterISORegionName)
-        saveUserConfiguration(lUserConfig)
 
     End Sub
 

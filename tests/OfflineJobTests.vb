@@ -320,18 +320,6 @@ Public Class OfflineJobTests
 	End Sub
 
 	<Fact>
-	Public Sub ApplicationLanguageIsStored()
-		Dim lChoose = Sub(uCulture As String) mProgram.OnWindow(Sub() W.menuCbApplicationLanguage.SelectedItem = W.menuCbApplicationLanguage.Items.Cast(Of dorsario.utility.BradalinCultureInfo).First(Function(c) c.getCultureString = uCulture))
-		lChoose("en-GB")
-		Try
-			Assert.Equal({"en", "GB"}, {StoredUser().applicationCulture.lang, StoredUser().applicationCulture.country})
-		Finally
-			lChoose("de-DE")
-		End Try
-		Assert.Equal({"de", "DE"}, {StoredUser().applicationCulture.lang, StoredUser().applicationCulture.country})
-	End Sub
-
-	<Fact>
 	Public Sub ScaleUpAndDownAreStoredAndResizeTheWindowFont()
 		Dim lSize As Single = mProgram.OnWindow(Function() W.Font.Size)
 		mProgram.OnWindow(Sub() W.menuItemScaleUp.PerformClick())
