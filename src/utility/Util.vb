@@ -98,7 +98,7 @@ Namespace utility
                     Throw New Exceptions.BradalinFileNotFoundException(uPdfFileame)
                 End If
                 openWithDesktop(uPdfFileame)
-                ' Logged only after Process.Start returned without throwing.
+                ' Logged only after the file was handed to the desktop without an exception.
                 writeToLog(logMessageAction.OPENPDF, "'" & uPdfFileame & "'")
             Catch ex As Exceptions.BradalinFileNotFoundException
                 ex.showMessage(MsgBoxStyle.Exclamation, False)
