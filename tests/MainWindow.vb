@@ -23,12 +23,22 @@ Public Class MainWindowFixture
 		Assert.NotNull(Window)
 	End Sub
 
+	''' <summary>
+	''' Runs uAction on the window's thread. A call that does not come back within a minute (a
+	''' window that a test left open holds it) fails the test instead of stopping the run.
+	''' </summary>
 	Public Function OnWindow(Of T)(ByVal uAction As Func(Of T)) As T
-		Return CType(Window.Invoke(uAction), T)
+		If Not Window.InvokeRequired Then Return uAction()
+		Dim lCall As IAsyncResult = Window.BeginInvoke(uAction)
+		Assert.True(lCall.AsyncWaitHandle.WaitOne(TimeSpan.FromMinutes(1)), "the window's thread did not finish a call within a minute")
+		Return CType(Window.EndInvoke(lCall), T)
 	End Function
 
 	Public Sub OnWindow(ByVal uAction As Action)
-		Window.Invoke(uAction)
+		OnWindow(Function()
+					 uAction()
+					 Return True
+				 End Function)
 	End Sub
 
 	''' <summary>
@@ -55,16 +65,22 @@ Public Class MainWindowFixture
 	Public Function Answer(ByVal uButtonText As String, Optional ByVal uSeconds As Integer = 10) As String
 		Dim lButton As Button = WaitFor(Function() OnWindow(Function() FindButton(uButtonText)), uSeconds)
 		Assert.True(lButton IsNot Nothing, "no dialog with a button '" & uButtonText & "'")
-		Return OnWindow(Function()
-							Dim lText As String = lButton.FindForm().Text
-							lButton.PerformClick()
-							Return lText
-						End Function)
+		Dim lForm As Form = OnWindow(Function() lButton.FindForm())
+		Dim lText As String = OnWindow(Function() lForm.Text)
+		' A click that comes before the dialog takes it is given again, as its user clicks again.
+		Dim lClosed As String = Nothing
+		Dim lEnd As Date = Now.AddSeconds(uSeconds)
+		While lClosed Is Nothing AndAlso Now < lEnd
+			OnWindow(Sub() lButton.PerformClick())
+			lClosed = WaitFor(Function() If(OnWindow(Function() lForm.IsDisposed OrElse Not lForm.Visible), "", Nothing), 2)
+		End While
+		Assert.True(lClosed IsNot Nothing, "the dialog '" & lText & "' stayed open")
+		Return lText
 	End Function
 
 	Private Function FindButton(ByVal uText As String) As Button
 		For Each lForm As Form In Application.OpenForms
-			If lForm IsNot Window AndAlso lForm.Visible Then
+			If lForm IsNot Window AndAlso lForm.Visible AndAlso lForm.IsHandleCreated Then
 				Dim lButton As Button = FindButtonIn(lForm, uText)
 				If lButton IsNot Nothing Then Return lButton
 			End If

@@ -16,22 +16,7 @@ Public Class ProgramStartTests
 	''' <summary>
 	''' A display of its own with a window manager, so the started program meets no other window.
 	''' </summary>
-	Private Shared ReadOnly mDisplay As String = StartOwnDisplay()
-
-	Private Shared Function StartOwnDisplay() As String
-		Dim lServer As Process = Process.Start(New ProcessStartInfo("Xvfb", "-displayfd 1 -screen 0 1280x1024x24") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-		Dim lDisplay As String = ":" & lServer.StandardOutput.ReadLine().Trim()
-		Dim lStart As New ProcessStartInfo("openbox") With {.UseShellExecute = False}
-		lStart.EnvironmentVariables("DISPLAY") = lDisplay
-		Dim lWindowManager As Process = Process.Start(lStart)
-		Thread.Sleep(500)
-		AddHandler AppDomain.CurrentDomain.ProcessExit, Sub()
-															For Each lProcess In {lWindowManager, lServer}
-																Try : lProcess.Kill() : Catch : End Try
-															Next
-														End Sub
-		Return lDisplay
-	End Function
+	Private Shared ReadOnly mDisplay As String = StartDisplay()
 
 	Public Sub New()
 		If Directory.Exists(mFolder) Then Directory.Delete(mFolder, True)

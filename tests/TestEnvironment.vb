@@ -11,7 +11,8 @@ Imports System.Xml.Serialization
 Public Module TestEnvironment
 	Public ReadOnly ProgramDir As String = Path.GetDirectoryName(GetType(dorsario.SettingsManager).Assembly.Location)
 	Public ReadOnly RepositoryRoot As String = FindRepositoryRoot()
-	Private mDisplayProcesses As New List(Of Process)
+	Private mRunProcesses As New List(Of Process)
+	Private mDisplay As String = Nothing
 
 	Private Function FindRepositoryRoot() As String
 		Dim lDir As String = ProgramDir
@@ -76,30 +77,38 @@ Public Module TestEnvironment
 	''' of stubs/bin come first on PATH.
 	''' </summary>
 	Public Sub EnsureDisplay()
-		SyncLock mDisplayProcesses
-			If mDisplayProcesses.Count > 0 Then Exit Sub
+		SyncLock mRunProcesses
+			If mDisplay IsNot Nothing Then Exit Sub
 			Environment.SetEnvironmentVariable("PATH", Path.Combine(RepositoryRoot, "stubs", "bin") & ":" & Environment.GetEnvironmentVariable("PATH"))
 			' Without an X input method Mono reads keys with XLookupString; its XIM path crashes
 			' (SIGSEGV in Xutf8LookupString) now and then on the keys that SendKeys sends.
 			Environment.SetEnvironmentVariable("MONO_WINFORMS_XIM_STYLE", "disabled")
 			System.Globalization.CultureInfo.DefaultThreadCurrentCulture = New System.Globalization.CultureInfo("de-DE")
-			Dim lDisplay As Integer = 70
-			While File.Exists("/tmp/.X11-unix/X" & lDisplay) OrElse File.Exists("/tmp/.X" & lDisplay & "-lock")
-				lDisplay += 1
-			End While
-			mDisplayProcesses.Add(Process.Start(New ProcessStartInfo("Xvfb", ":" & lDisplay & " -screen 0 1280x1024x24") With {.UseShellExecute = False}))
-			For i As Integer = 1 To 100
-				If File.Exists("/tmp/.X11-unix/X" & lDisplay) Then Exit For
-				Thread.Sleep(100)
-			Next
-			Environment.SetEnvironmentVariable("DISPLAY", ":" & lDisplay)
-			mDisplayProcesses.Add(Process.Start(New ProcessStartInfo("openbox") With {.UseShellExecute = False}))
-			Thread.Sleep(500)
-			AddHandler AppDomain.CurrentDomain.ProcessExit, Sub()
-																For Each lProcess In mDisplayProcesses
-																	Try : lProcess.Kill() : Catch : End Try
-																Next
-															End Sub
+			mDisplay = StartDisplay()
+			Environment.SetEnvironmentVariable("DISPLAY", mDisplay)
 		End SyncLock
 	End Sub
+
+	''' <summary>
+	''' Starts an Xvfb display with openbox on it for the rest of the test run and returns its name.
+	''' </summary>
+	Public Function StartDisplay() As String
+		Dim lServer As Process = StartForTheRun("Xvfb -displayfd 1 -screen 0 1280x1024x24")
+		Dim lDisplay As String = ":" & lServer.StandardOutput.ReadLine().Trim()
+		StartForTheRun("DISPLAY=" & lDisplay & " openbox")
+		Thread.Sleep(500)
+		Return lDisplay
+	End Function
+
+	''' <summary>
+	''' Starts uCommand in the background until the test process ends, however it ends: the
+	''' command is ended when its standard input closes with the test process.
+	''' </summary>
+	Private Function StartForTheRun(ByVal uCommand As String) As Process
+		Dim lProcess As Process = Process.Start(New ProcessStartInfo("sh", "-c '" & uCommand & " & cat >/dev/null; kill $!'") With {.UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
+		SyncLock mRunProcesses
+			mRunProcesses.Add(lProcess)
+		End SyncLock
+		Return lProcess
+	End Function
 End Module
