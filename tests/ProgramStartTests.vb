@@ -19,20 +19,11 @@ Public Class ProgramStartTests
 	Private Shared ReadOnly mDisplay As String = StartDisplay()
 
 	Public Sub New()
-		If Directory.Exists(mFolder) Then Directory.Delete(mFolder, True)
-		Directory.CreateDirectory(Path.Combine(mFolder, "update"))
-		For Each lFile In Directory.GetFiles(ProgramDir)
-			If Path.GetFileName(lFile) <> "settings.xml" Then File.Copy(lFile, Path.Combine(mFolder, Path.GetFileName(lFile)))
-		Next
-		MakeDataFolder(Path.Combine(mFolder, "data"))
+		CopyProgram(mFolder)
 	End Sub
 
 	Private Sub Start()
-		Dim lStart As New ProcessStartInfo("mono", "dorsario.exe") With {.WorkingDirectory = mFolder, .UseShellExecute = False}
-		lStart.EnvironmentVariables("MONO_IOMAP") = "all"
-		lStart.EnvironmentVariables("MONO_WINFORMS_XIM_STYLE") = "disabled"
-		lStart.EnvironmentVariables("DISPLAY") = mDisplay
-		mProgram = Process.Start(lStart)
+		mProgram = StartProgramIn(mFolder, mDisplay)
 	End Sub
 
 	Private Shared Function XDoTool(ByVal uArguments As String) As String

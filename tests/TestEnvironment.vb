@@ -73,6 +73,31 @@ Public Module TestEnvironment
 	End Sub
 
 	''' <summary>
+	''' A copy of the program in uFolder beside the test one, as its user installs it: the built
+	''' files without settings.xml, the sample data in data/ and an empty update/.
+	''' </summary>
+	Public Sub CopyProgram(ByVal uFolder As String)
+		If Directory.Exists(uFolder) Then Directory.Delete(uFolder, True)
+		Directory.CreateDirectory(Path.Combine(uFolder, "en-GB"))
+		Directory.CreateDirectory(Path.Combine(uFolder, "update"))
+		For Each lFile In Directory.GetFiles(ProgramDir).Where(Function(f) Path.GetFileName(f) <> "settings.xml").Concat(Directory.GetFiles(Path.Combine(ProgramDir, "en-GB")))
+			File.Copy(lFile, lFile.Replace(ProgramDir, uFolder))
+		Next
+		MakeDataFolder(Path.Combine(uFolder, "data"))
+	End Sub
+
+	''' <summary>
+	''' Starts the program in uFolder the way the README starts it, on uDisplay or the test display.
+	''' </summary>
+	Public Function StartProgramIn(ByVal uFolder As String, Optional ByVal uDisplay As String = Nothing) As Process
+		Dim lStart As New ProcessStartInfo("mono", "dorsario.exe") With {.UseShellExecute = False, .WorkingDirectory = uFolder}
+		lStart.EnvironmentVariables("MONO_IOMAP") = "all"
+		lStart.EnvironmentVariables("MONO_WINFORMS_XIM_STYLE") = "disabled"
+		If uDisplay IsNot Nothing Then lStart.EnvironmentVariables("DISPLAY") = uDisplay
+		Return Process.Start(lStart)
+	End Function
+
+	''' <summary>
 	''' Starts Xvfb with openbox once for the test run and points DISPLAY at it; the stand-ins
 	''' of stubs/bin come first on PATH.
 	''' </summary>

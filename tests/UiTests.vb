@@ -139,7 +139,7 @@ Public Class UiTests
 
 	<Fact>
 	Public Sub SecondStartReportsTheRunningProgram()
-		Dim lRunning As Process = Process.Start(New ProcessStartInfo("mono", "dorsario.exe") With {.WorkingDirectory = ProgramDir, .UseShellExecute = False})
+		Dim lRunning As Process = StartProgramIn(ProgramDir)
 		Try
 			Dim lCheck As MethodInfo = GetType(dorsario.BradalinMainForm).GetMethod("isAlreadyStarted", BindingFlags.NonPublic Or BindingFlags.Instance)
 			Dim lStart As IAsyncResult = mWindow.BeginInvoke(New Func(Of Object)(Function() lCheck.Invoke(mWindow, Nothing)))

@@ -6,7 +6,6 @@ Imports System.Security.Cryptography
 Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports System.Windows.Forms
-Imports System.Xml.Serialization
 
 ''' <summary>
 ''' Shared steps of the update tests: settings, the data folder, the result dialog.
@@ -328,27 +327,14 @@ Public Class UpdateStartTests
 
 	Private Function StartProgram(ByVal uServer As StandInServer, ByVal uUpdateType As String, ByVal uLastUpdate As Date) As Process
 		EnsureDisplay()
-		If Directory.Exists(mFolder) Then Directory.Delete(mFolder, True)
-		Directory.CreateDirectory(Path.Combine(mFolder, "en-GB"))
-		For Each lFile In Directory.GetFiles(ProgramDir).Where(Function(f) Path.GetFileName(f) <> "settings.xml").Concat(Directory.GetFiles(Path.Combine(ProgramDir, "en-GB")))
-			File.Copy(lFile, lFile.Replace(ProgramDir, mFolder))
-		Next
-		MakeDataFolder(Path.Combine(mFolder, "data"))
-		Directory.CreateDirectory(Path.Combine(mFolder, "update"))
-		Dim lSettings As New dorsario.DorsarioSettings
-		lSettings.clientSettings.serverDorsario = uServer.Url
-		lSettings.clientSettings.updateType = uUpdateType
-		lSettings.clientSettings.lastUpdate = Stamp(uLastUpdate)
-		lSettings.clientSettings.updateStatus = "OK"
-		Using lStream As Stream = File.Create(Path.Combine(mFolder, "settings.xml"))
-			Call New XmlSerializer(GetType(dorsario.DorsarioSettings)).Serialize(lStream, lSettings)
-		End Using
+		CopyProgram(mFolder)
+		WriteSettings(Sub(s)
+						  s.clientSettings.serverDorsario = uServer.Url
+						  s.clientSettings.updateType = uUpdateType
+						  s.clientSettings.lastUpdate = Stamp(uLastUpdate)
+					  End Sub, mFolder)
 		uServer.Change(mCard, Text.Encoding.ASCII.GetBytes("%PDF-1.4 card from the server"))
-
-		Dim lStart As New ProcessStartInfo("mono", "dorsario.exe") With {.UseShellExecute = False, .WorkingDirectory = mFolder}
-		lStart.EnvironmentVariables("MONO_IOMAP") = "all"
-		lStart.EnvironmentVariables("MONO_WINFORMS_XIM_STYLE") = "disabled"
-		Return Process.Start(lStart)
+		Return StartProgramIn(mFolder)
 	End Function
 
 	''' <summary>
