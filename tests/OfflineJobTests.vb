@@ -125,8 +125,16 @@ Public Class OfflineJobTests
 		End Try
 	End Function
 
+	''' <summary>
+	''' The settings the running window stored, read on its thread: a read beside the window's own
+	''' save makes that save fail, as Mono refuses to write a file that is open in the process.
+	''' </summary>
+	Private Function StoredByTheWindow() As dorsario.DorsarioSettings
+		Return mProgram.OnWindow(Function() StoredSettings())
+	End Function
+
 	Private Function StoredUser() As dorsario.DorsarioSettings.UserConfiguration
-		Return StoredSettings().userSettingsList.First(Function(u) u.user = SystemInformation.UserName.ToLower)
+		Return StoredByTheWindow().userSettingsList.First(Function(u) u.user = SystemInformation.UserName.ToLower)
 	End Function
 
 	<Fact>
@@ -311,7 +319,7 @@ Public Class OfflineJobTests
 		ChooseDatabase(Path.Combine(lOther, "dorsario.db"))
 		Try
 			Assert.Equal({lOther, "dorsario.db"}, MainWindowFixture.WaitFor(Function()
-																			   Dim lSettings = StoredSettings().clientSettings
+																			   Dim lSettings = StoredByTheWindow().clientSettings
 																			   Return If(lSettings.dataDir = lOther, {lSettings.dataDir, lSettings.databaseFile}, Nothing)
 																		   End Function))
 		Finally
