@@ -29,9 +29,15 @@ Public Class MainWindowFixture
 	''' </summary>
 	Public Function OnWindow(Of T)(ByVal uAction As Func(Of T)) As T
 		If Not Window.InvokeRequired Then Return uAction()
-		Dim lCall As IAsyncResult = Window.BeginInvoke(uAction)
-		Assert.True(lCall.AsyncWaitHandle.WaitOne(TimeSpan.FromMinutes(1)), "the window's thread did not finish a call within a minute")
-		Return CType(Window.EndInvoke(lCall), T)
+		Return CType(EndCall(Window.BeginInvoke(uAction)), T)
+	End Function
+
+	''' <summary>
+	''' Waits for a call started with BeginInvoke on the window and returns its result.
+	''' </summary>
+	Public Function EndCall(ByVal uCall As IAsyncResult) As Object
+		Assert.True(uCall.AsyncWaitHandle.WaitOne(TimeSpan.FromMinutes(1)), "the window's thread did not finish a call within a minute")
+		Return Window.EndInvoke(uCall)
 	End Function
 
 	Public Sub OnWindow(ByVal uAction As Action)

@@ -26,35 +26,25 @@ Public Class ProgramStartTests
 		mProgram = StartProgramIn(mFolder, mDisplay)
 	End Sub
 
-	Private Shared Function XDoTool(ByVal uArguments As String) As String
-		Dim lStart As New ProcessStartInfo("xdotool", uArguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-		lStart.EnvironmentVariables("DISPLAY") = mDisplay
-		Using lProcess As Process = Process.Start(lStart)
-			Dim lOutput As String = lProcess.StandardOutput.ReadToEnd()
-			lProcess.WaitForExit()
-			Return lOutput.Trim()
-		End Using
-	End Function
-
 	''' <summary>
 	''' The program's shown window whose title matches the pattern uTitle, waited for up to a minute.
 	''' </summary>
 	Private Function WindowOf(ByVal uTitle As String) As String
-		Return MainWindowFixture.WaitFor(Function() XDoTool("search --onlyvisible --pid " & mProgram.Id & " --name """ & uTitle & """").Split(ChrW(10)).FirstOrDefault(Function(w) w <> ""), 60)
+		Return MainWindowFixture.WaitFor(Function() XDoTool(mDisplay, "search --onlyvisible --pid " & mProgram.Id & " --name """ & uTitle & """").Split(ChrW(10)).FirstOrDefault(Function(w) w <> ""), 60)
 	End Function
 
 	''' <summary>
 	''' Clicks at uX, uY in the window; activating it first closes an open menu of it.
 	''' </summary>
 	Private Shared Sub Click(ByVal uWindow As String, ByVal uX As Integer, ByVal uY As Integer, Optional ByVal uActivate As Boolean = True)
-		XDoTool(If(uActivate, "windowactivate --sync " & uWindow & " ", "") & "mousemove --window " & uWindow & " " & uX & " " & uY & " click 1")
+		XDoTool(mDisplay, If(uActivate, "windowactivate --sync " & uWindow & " ", "") & "mousemove --window " & uWindow & " " & uX & " " & uY & " click 1")
 	End Sub
 
 	''' <summary>
 	''' Raises the window and presses uKey in it, as the user answers a dialog.
 	''' </summary>
 	Private Shared Sub Press(ByVal uWindow As String, ByVal uKey As String)
-		XDoTool("windowactivate --sync " & uWindow & " key " & uKey)
+		XDoTool(mDisplay, "windowactivate --sync " & uWindow & " key " & uKey)
 	End Sub
 
 	<Fact>
@@ -79,7 +69,7 @@ Public Class ProgramStartTests
 		Assert.NotNull(lWindow)
 		' The first click into the started window may only take the focus, so File is clicked
 		' until its menu has opened and Exit could be clicked.
-		XDoTool("windowactivate --sync " & lWindow)
+		XDoTool(mDisplay, "windowactivate --sync " & lWindow)
 		For lTry As Integer = 1 To 4
 			Click(lWindow, 116, 15, False)
 			Thread.Sleep(1000)

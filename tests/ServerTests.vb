@@ -105,8 +105,7 @@ Public Class ServerTests
 		Dim lSearch As MethodInfo = GetType(dorsario.BradalinMainForm).GetMethod("getVehicleDataFromLicencePlate", BindingFlags.NonPublic Or BindingFlags.Instance)
 		Dim lResult As IAsyncResult = mWindow.Window.BeginInvoke(Sub() lSearch.Invoke(mWindow.Window, {"D", uPlate}))
 		If uAnswer IsNot Nothing Then uAnswer()
-		Assert.True(lResult.AsyncWaitHandle.WaitOne(60000), "search did not end")
-		mWindow.Window.EndInvoke(lResult)
+		mWindow.EndCall(lResult)
 	End Sub
 
 	''' <summary>

@@ -98,6 +98,22 @@ Public Module TestEnvironment
 	End Function
 
 	''' <summary>
+	''' Runs xdotool on uDisplay, as a user works the windows there, and returns what it printed.
+	''' A run that does not end within 30 seconds (windowactivate --sync on a window that never
+	''' becomes active) fails the test.
+	''' </summary>
+	Public Function XDoTool(ByVal uDisplay As String, ByVal uArguments As String) As String
+		Dim lStart As New ProcessStartInfo("xdotool", uArguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+		lStart.EnvironmentVariables("DISPLAY") = uDisplay
+		Using lProcess As Process = Process.Start(lStart)
+			Dim lEnded As Boolean = lProcess.WaitForExit(30000)
+			If Not lEnded Then lProcess.Kill()
+			Assert.True(lEnded, "xdotool " & uArguments & " did not end")
+			Return lProcess.StandardOutput.ReadToEnd().Trim()
+		End Using
+	End Function
+
+	''' <summary>
 	''' Starts Xvfb with openbox once for the test run and points DISPLAY at it; the stand-ins
 	''' of stubs/bin come first on PATH.
 	''' </summary>

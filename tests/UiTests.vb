@@ -36,7 +36,7 @@ Public Class UiTests
 			Dim lDialog As Form = MainWindowFixture.WaitFor(Function() mFixture.OnWindow(Function() OtherForm()))
 			Assert.IsType(lEntry.Value, lDialog)
 			mFixture.OnWindow(Sub() lDialog.Close())
-			mWindow.EndInvoke(lClick)
+			mFixture.EndCall(lClick)
 		Next
 
 		Dim lStatus As New dorsario.responseStatusType With {.status = New dorsario.statusType With {.severityCode = 2, .messageCode = 4711, .severityText = "ERROR", .Value = "Serverfehler"}, .statusDetail = {}}
@@ -90,7 +90,7 @@ Public Class UiTests
 		Assert.Equal(lExpected.MessageTitle, lBox.Text)
 		Assert.StartsWith("Die Datei", lText)
 		Assert.Contains(lFile, lText)
-		mWindow.EndInvoke(lOpen)
+		mFixture.EndCall(lOpen)
 	End Sub
 
 	<Fact>
@@ -144,7 +144,7 @@ Public Class UiTests
 			Dim lCheck As MethodInfo = GetType(dorsario.BradalinMainForm).GetMethod("isAlreadyStarted", BindingFlags.NonPublic Or BindingFlags.Instance)
 			Dim lStart As IAsyncResult = mWindow.BeginInvoke(New Func(Of Object)(Function() lCheck.Invoke(mWindow, Nothing)))
 			mFixture.Answer("OK")
-			Assert.True(CBool(mWindow.EndInvoke(lStart)))
+			Assert.True(CBool(mFixture.EndCall(lStart)))
 		Finally
 			lRunning.Kill()
 			lRunning.WaitForExit()
@@ -156,9 +156,7 @@ Public Class UiTests
 	''' Keys as the user presses them on the display (xdotool), to the focused window.
 	''' </summary>
 	Private Sub PressKeys(ByVal uArguments As String)
-		Using lKeys As Process = Process.Start(New ProcessStartInfo("xdotool", uArguments) With {.UseShellExecute = False})
-			lKeys.WaitForExit()
-		End Using
+		XDoTool(Environment.GetEnvironmentVariable("DISPLAY"), uArguments)
 	End Sub
 
 	''' <summary>

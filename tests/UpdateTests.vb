@@ -58,7 +58,7 @@ Friend Module UpdateTestSteps
 		Assert.NotNull(lForm)
 		Dim lRows As String = uFixture.OnWindow(Function() String.Join("|", lForm.updateResultGrid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value)))))
 		uFixture.Answer("Schließen")
-		uFixture.Window.EndInvoke(lRun)
+		uFixture.EndCall(lRun)
 		Return lRows
 	End Function
 
@@ -180,7 +180,7 @@ Public Class UpdateTests
 
 		Dim lRun As IAsyncResult = mFixture.Window.BeginInvoke(Sub() mFixture.Window.menuItemDeltaUpdate.PerformClick())
 		Assert.Equal("Server-Kommunikationsfehler", mFixture.Answer("OK", 60))
-		mFixture.Window.EndInvoke(lRun)
+		mFixture.EndCall(lRun)
 
 		Assert.Equal(lData, Snapshot())
 		Assert.Equal(lLastUpdate, StoredSettings().lastUpdate)
@@ -325,7 +325,13 @@ Public Class UpdateStartTests
 	Private ReadOnly mFolder As String = Path.Combine(ProgramDir, "startcopy")
 	Private ReadOnly mCard As String = Path.Combine("pdf", "de-01-023-0046.pdf")
 
+	''' <summary>
+	''' A display of its own with a window manager, so the started program meets no other window.
+	''' </summary>
+	Private Shared ReadOnly mDisplay As String = StartDisplay()
+
 	Private Function StartProgram(ByVal uServer As StandInServer, ByVal uUpdateType As String, ByVal uLastUpdate As Date) As Process
+		' The stand-ins of stubs/bin on PATH, as for every run of the program.
 		EnsureDisplay()
 		CopyProgram(mFolder)
 		WriteSettings(Sub(s)
@@ -334,7 +340,7 @@ Public Class UpdateStartTests
 						  s.clientSettings.lastUpdate = Stamp(uLastUpdate)
 					  End Sub, mFolder)
 		uServer.Change(mCard, Text.Encoding.ASCII.GetBytes("%PDF-1.4 card from the server"))
-		Return StartProgramIn(mFolder)
+		Return StartProgramIn(mFolder, mDisplay)
 	End Function
 
 	''' <summary>
@@ -346,23 +352,20 @@ Public Class UpdateStartTests
 	End Function
 
 	''' <summary>
-	''' The visible windows on the test display whose names match uWindowName.
+	''' The visible windows on the program's display whose names match uWindowName.
 	''' </summary>
 	Private Function WindowIds(ByVal uWindowName As String) As String()
-		Dim lSearch As Process = Process.Start(New ProcessStartInfo("xdotool", "search --onlyvisible --name """ & uWindowName & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-		Dim lIds As String = lSearch.StandardOutput.ReadToEnd()
-		lSearch.WaitForExit()
-		Return lIds.Split({ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+		Return XDoTool(mDisplay, "search --onlyvisible --name """ & uWindowName & """").Split({ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
 	End Function
 
 	''' <summary>
-	''' Waits up to 60 seconds for a window matching uWindowName that is not one of uOthers,
-	''' activates it and types uKeys there with xdotool.
+	''' Waits up to 60 seconds for a window matching uWindowName, activates it and types uKeys there
+	''' with xdotool.
 	''' </summary>
-	Private Sub TypeInto(ByVal uWindowName As String, ByVal uKeys As String, Optional ByVal uOthers() As String = Nothing)
-		Dim lWindow As String = MainWindowFixture.WaitFor(Function() WindowIds(uWindowName).Except(If(uOthers, {})).FirstOrDefault(), 60)
+	Private Sub TypeInto(ByVal uWindowName As String, ByVal uKeys As String)
+		Dim lWindow As String = MainWindowFixture.WaitFor(Function() WindowIds(uWindowName).FirstOrDefault(), 60)
 		Assert.True(lWindow IsNot Nothing, "no window '" & uWindowName & "'")
-		Process.Start(New ProcessStartInfo("xdotool", "windowactivate --sync " & lWindow & " key --delay 200 " & uKeys) With {.UseShellExecute = False}).WaitForExit()
+		XDoTool(mDisplay, "windowactivate --sync " & lWindow & " key --delay 200 " & uKeys)
 	End Sub
 
 	<Fact>
@@ -385,9 +388,6 @@ Public Class UpdateStartTests
 	<InlineData("Tab Return", "on exit")>
 	<InlineData("Escape", "cancel")>
 	Public Sub ReminderOfOldDataAtStartOffersNowOnExitAndCancel(ByVal uKeys As String, ByVal uButton As String)
-		EnsureDisplay()
-		' Main windows of other program runs on the display (the tests' own) are left alone.
-		Dim lOtherWindows() As String = WindowIds("BRADALIN")
 		Using lServer As New StandInServer("server-reminder"), lProgram As Process = StartProgram(lServer, "manual", Now.AddDays(-30))
 			Try
 				TypeInto("^Datenaktualisierung$", uKeys)
@@ -396,7 +396,7 @@ Public Class UpdateStartTests
 						Assert.True(CardArrives(60))
 					Case "on exit"
 						Assert.False(CardArrives(10))
-						TypeInto("BRADALIN", "alt+F4", lOtherWindows)
+						TypeInto("BRADALIN", "alt+F4")
 						Assert.True(CardArrives(60))
 					Case "cancel"
 						Assert.True(lProgram.WaitForExit(30000))
