@@ -273,7 +273,7 @@ Public Class ServerTests
 						 f.tbProxyUser.Text = "proxyuser"
 						 f.tbProxyPassword.Text = "geheim"
 					 End Sub)
-			Dim lStored As XElement = XDocument.Load(Path.Combine(ProgramDir, "settings.xml")).Descendants("proxyConfiguration").Single()
+			Dim lStored As XElement = mWindow.OnWindow(Function() XDocument.Load(Path.Combine(ProgramDir, "settings.xml"))).Descendants("proxyConfiguration").Single()
 			Assert.Equal("MANUAL", lStored.Attribute("configType").Value)
 			Assert.Equal("MANUAL", lStored.Element("proxyUserAuthentication").Attribute("proxyUserAuthenticationType").Value)
 			Assert.Equal("proxyuser", lStored.Element("proxyUserAuthentication").Element("proxyUser").Value)

@@ -15,23 +15,24 @@ Friend Module UpdateTestSteps
 
 	''' <summary>
 	''' Stores server address and update settings through the program's settings manager, builds
-	''' the shared server adapter anew and lets the main window read the settings again.
+	''' the shared server adapter anew and lets the main window read the settings again. All of it
+	''' runs on the window's thread, where the program reads and saves settings.xml: Mono refuses to
+	''' open the file while it is open elsewhere in the process.
 	''' </summary>
 	Public Sub UseSettings(ByVal uFixture As MainWindowFixture, ByVal uServerUrl As String, ByVal uLastUpdate As String, Optional ByVal uUpdateType As String = "manual")
-		Dim lSettings As New dorsario.SettingsManager()
-		lSettings.setServerDorsario(uServerUrl)
-		lSettings.setLastUpdate(uLastUpdate)
-		lSettings.setUpdateType(uUpdateType)
-		lSettings.setUpdateStatus(dorsario.DorsarioSettings.UpdateStatusType.OK)
-		' On the window's thread, where the program builds the adapter and reads the settings again.
 		uFixture.OnWindow(Sub()
+							  Dim lSettings As New dorsario.SettingsManager()
+							  lSettings.setServerDorsario(uServerUrl)
+							  lSettings.setLastUpdate(uLastUpdate)
+							  lSettings.setUpdateType(uUpdateType)
+							  lSettings.setUpdateStatus(dorsario.DorsarioSettings.UpdateStatusType.OK)
 							  lSettings.getWebServiceAdapter(True)
 							  uFixture.Window.InitialRettungsdatenblaetter(True)
 						  End Sub)
 	End Sub
 
-	Public Function StoredSettings() As dorsario.DorsarioSettings.ClientConfiguration
-		Return New dorsario.SettingsManager().getSettings().clientSettings
+	Public Function StoredSettings(ByVal uFixture As MainWindowFixture) As dorsario.DorsarioSettings.ClientConfiguration
+		Return uFixture.OnWindow(Function() New dorsario.SettingsManager().getSettings().clientSettings)
 	End Function
 
 	Public Function FileMd5(ByVal uFile As String) As String
@@ -62,8 +63,8 @@ Friend Module UpdateTestSteps
 		Return lRows
 	End Function
 
-	Public Function LastUpdate() As Date
-		Return Date.ParseExact(StoredSettings().lastUpdate, "dd.MM.yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+	Public Function LastUpdate(ByVal uFixture As MainWindowFixture) As Date
+		Return Date.ParseExact(StoredSettings(uFixture).lastUpdate, "dd.MM.yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
 	End Function
 
 	Public Function Stamp(ByVal uTime As Date) As String
@@ -81,7 +82,7 @@ Public Class UpdateTests
 
 	Private ReadOnly mFixture As MainWindowFixture
 
-	Private ReadOnly mSettings As String = File.ReadAllText(Path.Combine(ProgramDir, "settings.xml"))
+	Private ReadOnly mSettings As String
 	Private ReadOnly mCulture As Globalization.CultureInfo = Thread.CurrentThread.CurrentCulture
 
 	''' <summary>
@@ -91,6 +92,7 @@ Public Class UpdateTests
 	Public Sub New(ByVal uFixture As MainWindowFixture)
 		mFixture = uFixture
 		Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+		mSettings = uFixture.OnWindow(Function() File.ReadAllText(Path.Combine(ProgramDir, "settings.xml")))
 	End Sub
 
 	''' <summary>
@@ -98,8 +100,8 @@ Public Class UpdateTests
 	''' </summary>
 	Public Sub Dispose() Implements IDisposable.Dispose
 		MakeDataFolder(DataDir)
-		File.WriteAllText(Path.Combine(ProgramDir, "settings.xml"), mSettings)
 		mFixture.OnWindow(Sub()
+							  File.WriteAllText(Path.Combine(ProgramDir, "settings.xml"), mSettings)
 							  Call New dorsario.SettingsManager().getWebServiceAdapter(True)
 							  mFixture.Window.InitialRettungsdatenblaetter(True)
 						  End Sub)
@@ -131,8 +133,8 @@ Public Class UpdateTests
 			For Each lFile In {"dorsario.db", Path.Combine("pdf", "de-01-077-0003.pdf"), Path.Combine("image", "01-077-0003-front.jpg")}
 				Assert.Equal(FileMd5(Path.Combine(lServer.DataFolder, lFile)), FileMd5(Path.Combine(DataDir, lFile)))
 			Next
-			Assert.True(LastUpdate() > Now.AddMinutes(-1))
-			Assert.Equal("OK", StoredSettings().updateStatus)
+			Assert.True(LastUpdate(mFixture) > Now.AddMinutes(-1))
+			Assert.Equal("OK", StoredSettings(mFixture).updateStatus)
 			Assert.NotSame(lStatusPicture, mFixture.OnWindow(Function() mFixture.Window.UpdatePictureBox2.BackgroundImage))
 
 			' The new maker is in the list; choosing it offers its main type and its legal notice.
@@ -183,8 +185,8 @@ Public Class UpdateTests
 		mFixture.EndCall(lRun)
 
 		Assert.Equal(lData, Snapshot())
-		Assert.Equal(lLastUpdate, StoredSettings().lastUpdate)
-		Assert.Equal("NOK", StoredSettings().updateStatus)
+		Assert.Equal(lLastUpdate, StoredSettings(mFixture).lastUpdate)
+		Assert.Equal("NOK", StoredSettings(mFixture).updateStatus)
 	End Sub
 
 	''' <summary>
@@ -253,7 +255,7 @@ Public Class UpdateTests
 
 				Assert.Equal(lOld, FileMd5(Path.Combine(DataDir, lImage)))
 				Assert.Equal(FileMd5(Path.Combine(lServer.DataFolder, lImage)), FileMd5(Path.Combine(ProgramDir, "update", "data", lImage & ".fail")))
-				Assert.Equal("NOK", StoredSettings().updateStatus)
+				Assert.Equal("NOK", StoredSettings(mFixture).updateStatus)
 			Finally
 				lRelay.Stop()
 			End Try
@@ -298,19 +300,23 @@ Public Class UpdateTests
 			' The timer: daily at a time still to come today (due yesterday, before the stored
 			' update): no update; weekly on today's weekday at a time passed since the update
 			' stored half an hour ago: the update runs.
-			Dim lSettings As New dorsario.SettingsManager()
+			Dim lSettings As dorsario.SettingsManager = mFixture.OnWindow(Function() New dorsario.SettingsManager())
 			Dim lTimerSettings As New dorsario.utility.ApplicationSettings()
 			lTimerSettings.setTimerInterval(200)
-			lSettings.setUpdateType("daily")
-			lSettings.setUpdateTime(Now.AddMinutes(2).ToString("HH:mm"))
-			lSettings.setLastUpdate(Stamp(Now.AddHours(-1)))
-			mFixture.OnWindow(Sub() dorsario.utility.TimerSettings.timerSettings(New dorsario.SettingsManager(), lTimerSettings, mFixture.Window))
+			mFixture.OnWindow(Sub()
+								  lSettings.setUpdateType("daily")
+								  lSettings.setUpdateTime(Now.AddMinutes(2).ToString("HH:mm"))
+								  lSettings.setLastUpdate(Stamp(Now.AddHours(-1)))
+								  dorsario.utility.TimerSettings.timerSettings(New dorsario.SettingsManager(), lTimerSettings, mFixture.Window)
+							  End Sub)
 			Assert.Null(MainWindowFixture.WaitFor(Function() mFixture.OnWindow(Function() Application.OpenForms.OfType(Of dorsario.FormUpdateResult)().FirstOrDefault()), 2))
 
-			lSettings.setUpdateType("weekly")
-			lSettings.setUpdateTime(Now.AddMinutes(-1).ToString("HH:mm"))
-			lSettings.setUpdateWeekday(CStr((CInt(Now.DayOfWeek) + 6) Mod 7 + 1))
-			lSettings.setLastUpdate(Stamp(Now.AddMinutes(-30)))
+			mFixture.OnWindow(Sub()
+								  lSettings.setUpdateType("weekly")
+								  lSettings.setUpdateTime(Now.AddMinutes(-1).ToString("HH:mm"))
+								  lSettings.setUpdateWeekday(CStr((CInt(Now.DayOfWeek) + 6) Mod 7 + 1))
+								  lSettings.setLastUpdate(Stamp(Now.AddMinutes(-30)))
+							  End Sub)
 			lServer.Change(Path.Combine("pdf", "de-042-0000.pdf"), Text.Encoding.ASCII.GetBytes("%PDF-1.4 new notice"))
 			Assert.Equal("database 0 0 0 0|pdf 1 0 0 1|image 0 0 0 0", RunAndReadResult(mFixture, Sub() dorsario.utility.TimerSettings.timerSettings(New dorsario.SettingsManager(), lTimerSettings, mFixture.Window)))
 		End Using
