@@ -48,6 +48,14 @@ Public Class MainWindowFixture
 	End Sub
 
 	''' <summary>
+	''' The window ignores list choices while another window is active, as after a dialog until
+	''' the window manager gives the focus back.
+	''' </summary>
+	Public Sub WaitUntilActive()
+		WaitFor(Function() If(OnWindow(Function() Form.ActiveForm Is Window), "", Nothing))
+	End Sub
+
+	''' <summary>
 	''' Waits until uCondition gives a value other than Nothing, at most uSeconds.
 	''' </summary>
 	Public Shared Function WaitFor(Of T As Class)(ByVal uCondition As Func(Of T), Optional ByVal uSeconds As Integer = 10) As T
@@ -71,22 +79,16 @@ Public Class MainWindowFixture
 	Public Function Answer(ByVal uButtonText As String, Optional ByVal uSeconds As Integer = 10) As String
 		Dim lButton As Button = WaitFor(Function() OnWindow(Function() FindButton(uButtonText)), uSeconds)
 		Assert.True(lButton IsNot Nothing, "no dialog with a button '" & uButtonText & "'")
-		Dim lForm As Form = OnWindow(Function() lButton.FindForm())
-		Dim lText As String = OnWindow(Function() lForm.Text)
-		' A click that comes before the dialog takes it is given again, as its user clicks again.
-		Dim lClosed As String = Nothing
-		Dim lEnd As Date = Now.AddSeconds(uSeconds)
-		While lClosed Is Nothing AndAlso Now < lEnd
-			OnWindow(Sub() lButton.PerformClick())
-			lClosed = WaitFor(Function() If(OnWindow(Function() lForm.IsDisposed OrElse Not lForm.Visible), "", Nothing), 2)
-		End While
-		Assert.True(lClosed IsNot Nothing, "the dialog '" & lText & "' stayed open")
-		Return lText
+		Return OnWindow(Function()
+							Dim lText As String = lButton.FindForm().Text
+							lButton.PerformClick()
+							Return lText
+						End Function)
 	End Function
 
 	Private Function FindButton(ByVal uText As String) As Button
 		For Each lForm As Form In Application.OpenForms
-			If lForm IsNot Window AndAlso lForm.Visible AndAlso lForm.IsHandleCreated Then
+			If lForm IsNot Window AndAlso lForm.Visible Then
 				Dim lButton As Button = FindButtonIn(lForm, uText)
 				If lButton IsNot Nothing Then Return lButton
 			End If

@@ -34,16 +34,8 @@ Public Class OfflineJobTests
 							  Next
 							  W.Activate()
 						  End Sub)
-		WaitUntilActive()
+		mProgram.WaitUntilActive()
 		mProgram.OnWindow(Sub() W.btnResetManualSelection.PerformClick())
-	End Sub
-
-	''' <summary>
-	''' The window ignores list choices while another window is active, as after a dialog until
-	''' the window manager gives the focus back.
-	''' </summary>
-	Private Sub WaitUntilActive()
-		MainWindowFixture.WaitFor(Function() If(mProgram.OnWindow(Function() Form.ActiveForm Is W), "", Nothing))
 	End Sub
 
 	Private Shared Function MakeRecordingOpener() As String
@@ -261,7 +253,7 @@ Public Class OfflineJobTests
 							  lDialog.btnUp.PerformClick()
 						  End Sub)
 		mProgram.Answer("OK")
-		WaitUntilActive()
+		mProgram.WaitUntilActive()
 	End Sub
 
 	<Fact>

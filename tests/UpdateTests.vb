@@ -138,6 +138,7 @@ Public Class UpdateTests
 			Assert.NotSame(lStatusPicture, mFixture.OnWindow(Function() mFixture.Window.UpdatePictureBox2.BackgroundImage))
 
 			' The new maker is in the list; choosing it offers its main type and its legal notice.
+			mFixture.WaitUntilActive()
 			Dim lLists As String = mFixture.OnWindow(Function()
 														 Dim lWindow = mFixture.Window
 														 Dim lIndex As Integer = lWindow.cbHersteller.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = "Dravena")
