@@ -139,6 +139,10 @@ Public Class UiTests
 
 	<Fact>
 	Public Sub SecondStartReportsTheRunningProgram()
+		' The other start works in the window's folder and may be saving settings.xml when it is
+		' ended, so the window's settings are put back afterwards.
+		Dim lSettingsFile As String = Path.Combine(ProgramDir, "settings.xml")
+		Dim lSettings As String = mFixture.OnWindow(Function() File.ReadAllText(lSettingsFile))
 		Dim lRunning As Process = StartProgramIn(ProgramDir)
 		Try
 			Dim lCheck As MethodInfo = GetType(dorsario.BradalinMainForm).GetMethod("isAlreadyStarted", BindingFlags.NonPublic Or BindingFlags.Instance)
@@ -148,6 +152,7 @@ Public Class UiTests
 		Finally
 			lRunning.Kill()
 			lRunning.WaitForExit()
+			mFixture.OnWindow(Sub() File.WriteAllText(lSettingsFile, lSettings))
 		End Try
 		mFixture.OnWindow(Sub() mWindow.Activate())
 	End Sub
