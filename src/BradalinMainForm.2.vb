@@ -181,10 +181,13 @@ Partial Public Class BradalinMainForm
 
     ''' <summary>
     ''' Returning True discards the message before it is dispatched. While this filter is installed,
-    ''' every left-button click, double-click and key press in the application is blocked. All other
-    ''' messages pass through.
+    ''' every left-button click, double-click and key press meant for this window is blocked. A
+    ''' message box runs its own loop on Windows, which the filter never sees; under Mono it is a
+    ''' form of this loop, so what is meant for another form passes. All other messages pass through.
     ''' </summary>
     Public Function PreFilterMessage(ByRef m As System.Windows.Forms.Message) As Boolean Implements IMessageFilter.PreFilterMessage
+        Dim lForm As Form = TryCast(Control.FromChildHandle(m.HWnd)?.TopLevelControl, Form)
+        If lForm IsNot Nothing AndAlso lForm IsNot Me Then Return False
         Select Case m.Msg
             Case LButtonDown, LButtonUp, LButtonDoubleClick
                 Return True

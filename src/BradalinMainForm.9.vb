@@ -360,6 +360,18 @@ Partial Public Class BradalinMainForm
         End If
     End Sub
 
+    ''' <summary>
+    ''' Mono's MaskedTextBox types a character without raising KeyPress, and a space at a separator
+    ''' goes into the next field; there the space is handled on its key. A space at a separator stays
+    ''' out, as Windows' box takes it as that separator.
+    ''' </summary>
+    Private Sub handleLicenseNumberSpaceKey(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles tbVehicleLicenceNumber.KeyDown
+        If e.KeyCode <> Keys.Space OrElse Type.GetType("Mono.Runtime") Is Nothing Then Return
+        Dim lKeyPress As New System.Windows.Forms.KeyPressEventArgs(" "c)
+        handleLicenseNumberSpace(sender, lKeyPress)
+        e.SuppressKeyPress = lKeyPress.Handled OrElse (cbLicenseNumberAutoFormat.Checked AndAlso Not tbVehicleLicenceNumber.MaskedTextProvider.IsEditPosition(tbVehicleLicenceNumber.SelectionStart))
+    End Sub
+
     Public Sub setDropDownWidth(ByVal uComboBox As System.Windows.Forms.ComboBox, Optional uComboBoxWidth As Integer = 0)
         Dim g As Graphics = Me.CreateGraphics()
 

@@ -86,6 +86,20 @@ Public Class MainWindowFixture
 						End Function)
 	End Function
 
+	''' <summary>
+	''' Answers the open form uForm on the display as the user does (xdotool): a click in the middle
+	''' of its button uButtonText, or uKey pressed. Waits for the form to close and returns its text.
+	''' </summary>
+	Public Function AnswerOnDisplay(ByVal uForm As Form, ByVal uButtonText As String, Optional ByVal uKey As String = Nothing) As String
+		Dim lButton As Button = OnWindow(Function() FindButtonIn(uForm, uButtonText))
+		Assert.True(lButton IsNot Nothing, "no button '" & uButtonText & "'")
+		Dim lText As String = OnWindow(Function() uForm.Text)
+		Dim lCentre As Drawing.Point = OnWindow(Function() lButton.PointToScreen(New Drawing.Point(lButton.Width \ 2, lButton.Height \ 2)))
+		XDoTool(Environment.GetEnvironmentVariable("DISPLAY"), If(uKey Is Nothing, "mousemove " & lCentre.X & " " & lCentre.Y & " click 1", "key " & uKey))
+		Assert.True(WaitFor(Function() If(OnWindow(Function() uForm.Visible), Nothing, "")) IsNot Nothing, "'" & lText & "' still open after " & If(uKey, "a click on " & uButtonText))
+		Return lText
+	End Function
+
 	Private Function FindButton(ByVal uText As String) As Button
 		For Each lForm As Form In Application.OpenForms
 			If lForm IsNot Window AndAlso lForm.Visible Then

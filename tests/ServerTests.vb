@@ -146,13 +146,14 @@ Public Class ServerTests
 	End Function
 
 	''' <summary>
-	''' The open message box's title and text, then answers it.
+	''' The open message box's title and text, then answers it: on the display, a click on uButton
+	''' or uKey; else by the button's own click.
 	''' </summary>
-	Private Function AnswerMessage(Optional ByVal uButton As String = "OK") As String
+	Private Function AnswerMessage(Optional ByVal uButton As String = "OK", Optional ByVal uKey As String = Nothing, Optional ByVal uOnDisplay As Boolean = True) As String
 		Dim lBox As Form = MainWindowFixture.WaitFor(Function() mWindow.OnWindow(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible)), 30)
 		Assert.True(lBox IsNot Nothing, "no message box")
 		Dim lText As String = mWindow.OnWindow(Function() CStr(lBox.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(lBox)))
-		Return mWindow.Answer(uButton) & ": " & lText
+		Return If(uOnDisplay, mWindow.AnswerOnDisplay(lBox, uButton, uKey), mWindow.Answer(uButton)) & ": " & lText
 	End Function
 
 	<Fact>
@@ -179,19 +180,65 @@ Public Class ServerTests
 		End Try
 	End Sub
 
+	''' <summary>
+	''' A plate typed into the box (xdotool) and searched with its button, behind the right-2 check:
+	''' with "Formatieren" a space leads to the next field of the mask, from a prefix of one and of
+	''' two letters; without it the plate is searched as typed.
+	''' </summary>
+	<Fact>
+	Public Sub TypedPlateIsSearchedWithTheFieldsTheUserTyped()
+		Dim w As dorsario.BradalinMainForm = mWindow.Window
+		Dim lSent As FieldInfo = GetType(dorsario.BradalinMainForm).GetField("lisencePlateNumber", BindingFlags.NonPublic Or BindingFlags.Instance)
+		Try
+			For Each lPlate In {({"B AB 1234", "B  AB1234", "SAMPLE00000000045"}), ({"HH LG 51", "HH LG  51", "SAMPLE00000000051"}), ({"M XY 987", "M XY 987", "SAMPLE00000000050"})}
+				mWindow.OnWindow(Sub()
+									 w.tableCellKbaVehicleIdentification.Enabled = True
+									 w.cbLicenseNumberAutoFormat.Checked = lPlate(0) <> "M XY 987"
+									 w.tbVehicleLicenceNumber.Text = ""
+									 w.Activate()
+									 w.tbVehicleLicenceNumber.Focus()
+									 w.tbVehicleLicenceNumber.SelectionStart = 0
+								 End Sub)
+				mWindow.WaitUntilActive()
+				XDoTool(Environment.GetEnvironmentVariable("DISPLAY"), "type --delay 100 """ & lPlate(0) & """")
+				Assert.NotNull(MainWindowFixture.WaitFor(Function() If(mWindow.OnWindow(Function() w.tbVehicleLicenceNumber.Text.Replace(" ", "")) = lPlate(0).Replace(" ", ""), "", Nothing)))
+				Dim lSearch As IAsyncResult = Click(Sub() w.btnLicenseSearch.PerformClick())
+				' The sample data holds two vehicles for 0005 / XYZ: they are chosen by hand.
+				If lPlate(0) <> "B AB 1234" Then Assert.StartsWith("Manuelle Auswahl erforderlich", AnswerMessage())
+				mWindow.EndCall(lSearch)
+				Assert.Equal(lPlate(1), CStr(mWindow.OnWindow(Function() lSent.GetValue(w))))
+				Assert.Equal(lPlate(2), mWindow.OnWindow(Function() w.tbVIN.Text))
+			Next
+		Finally
+			mWindow.OnWindow(Sub()
+								 w.cbLicenseNumberAutoFormat.Checked = True
+								 w.tableCellKbaVehicleIdentification.Enabled = False
+							 End Sub)
+		End Try
+	End Sub
+
 	<Fact>
 	Public Sub PlateSearchShowsEachKindOfFailure()
 		Dim w As dorsario.BradalinMainForm = mWindow.Window
 
 		' No vehicle: the stand-in's answer for a plate not in its table.
 		Dim lNoVehicleTitle As String = New dorsario.exceptions.NoVehicleDataDeliveredException("").MessageTitle
-		SearchPlate("X YZ 999", Sub() Assert.StartsWith(lNoVehicleTitle & ": ", AnswerMessage()))
+		' While the search shows it, the search's filter still holds clicks and keys meant for the
+		' window, and lets the message box have its own.
+		SearchPlate("X YZ 999", Sub()
+									Dim lBox As Form = OpenForm(GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm"))
+									For Each lMessage In {&H201, &H100}
+										Assert.True(mWindow.OnWindow(Function() w.PreFilterMessage(Message.Create(w.btnLicenseSearch.Handle, lMessage, IntPtr.Zero, IntPtr.Zero))))
+										Assert.False(mWindow.OnWindow(Function() w.PreFilterMessage(Message.Create(lBox.Handle, lMessage, IntPtr.Zero, IntPtr.Zero))))
+									Next
+									Assert.StartsWith(lNoVehicleTitle & ": ", AnswerMessage())
+								End Sub)
 		Assert.Equal("", mWindow.OnWindow(Function() w.tbKbaKey.Text))
 
 		' A response without a status, and one with severity 2.
 		Using lResponder As New TestResponder("")
 			UseServer("http://127.0.0.1:" & lResponder.Port)
-			SearchPlate("B AB 1234", Sub() Assert.Equal("Server-Kommunikationsfehler", AnswerMessage().Split(":"c)(0)))
+			SearchPlate("B AB 1234", Sub() Assert.Equal("Server-Kommunikationsfehler", AnswerMessage(uKey:="Return").Split(":"c)(0)))
 		End Using
 		Using lResponder As New TestResponder("<responseStatus><status severityCode=""2"" severityText=""ERROR"" messageCode=""40009"">Wartungsarbeiten</status><statusDetail severityCode=""2"" severityText=""ERROR"" messageCode=""40009"">Wartungsarbeiten</statusDetail></responseStatus>")
 			UseServer("http://127.0.0.1:" & lResponder.Port)
@@ -212,9 +259,16 @@ Public Class ServerTests
 	Public Sub LocalSearchesFindTheVehicleWithoutTheServer()
 		Dim w As dorsario.BradalinMainForm = mWindow.Window
 
-		' HSN and TSN as seven characters, in the box without the plate format.
+		' HSN and TSN as seven characters, in the box without the plate format; other lengths are
+		' refused with a message.
 		mWindow.OnWindow(Sub()
 							 w.cbLicenseNumberAutoFormat.Checked = False
+							 w.tbVehicleLicenceNumber.Text = "06030"
+						 End Sub)
+		Dim lSearch As IAsyncResult = Click(Sub() w.menuLocalHsnTsnSearch.PerformClick())
+		Assert.Contains("7 Zeichen", AnswerMessage(uKey:="Return"))
+		mWindow.EndCall(lSearch)
+		mWindow.OnWindow(Sub()
 							 w.tbVehicleLicenceNumber.Text = "0603005"
 							 w.menuLocalHsnTsnSearch.PerformClick()
 							 w.cbLicenseNumberAutoFormat.Checked = True
@@ -242,7 +296,7 @@ Public Class ServerTests
 							 f.activationKey.Text = "KEY-4711"
 						 End Sub)
 		Click(Sub() f.form_datCustomerSettings_btActivate.PerformClick())
-		Assert.Contains("Kundennummer hat ungültige Länge", AnswerMessage())
+		Assert.Contains("Kundennummer hat ungültige Länge", AnswerMessage(uOnDisplay:=False))
 		Assert.DoesNotContain("activateApplication", mServer.Log)
 
 		' The user corrects the number and leaves the box for the button.
