@@ -304,6 +304,7 @@ Partial Public Class BradalinMainForm
     Private Sub DatenbankToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemSelectDatabase.Click
         Try
             mSettingsManager.SelectClientDatabase()
+            InitialRettungsdatenblaetter(True)
         Catch ex As exceptions.ClientDatabaseNotSelectedException
             'do nothing, since no database file has been selected
         End Try

@@ -977,9 +977,9 @@ Public Class SettingsManager
 
     ''' <summary>
     ''' The database is opened before anything is stored, so a file that fails to open is never
-    ''' recorded. The file name and folder are then stored separately: "C:\data\dorsario.db" becomes
-    ''' databaseFile "dorsario.db" and dataDir "C:\data", and setDataDir creates image and pdf there if
-    ''' missing.
+    ''' recorded. The folder is stored before the file name, which is looked for in it:
+    ''' "C:\data\dorsario.db" becomes dataDir "C:\data" and databaseFile "dorsario.db", and setDataDir
+    ''' creates image and pdf there if missing.
     ''' </summary>
     Friend Function CheckDatabaseAndGet(ByRef uSettingsManager As SettingsManager, ByRef uDatabaseFilename As String) As ClientDatabase
         If Not File.Exists(uDatabaseFilename) Then
@@ -988,8 +988,8 @@ Public Class SettingsManager
 
         Dim lClientDatabase = New ClientDatabase(uDatabaseFilename, uSettingsManager.getUserConfiguration.dataLanguagePriority, True)
 
-        uSettingsManager.setDatabaseFile(Path.GetFileName(uDatabaseFilename))
         uSettingsManager.setDataDir(Path.GetDirectoryName(uDatabaseFilename))
+        uSettingsManager.setDatabaseFile(Path.GetFileName(uDatabaseFilename))
         Return lClientDatabase
     End Function
 

@@ -287,10 +287,11 @@ Public Class OfflineJobTests
 	End Sub
 
 	''' <summary>
-	''' Chooses uDatabase in the file dialog of Settings > database.
+	''' Chooses uDatabase in the file dialog of Settings > database, or in the one open already.
 	''' </summary>
-	Private Sub ChooseDatabase(ByVal uDatabase As String)
-		Dim lDialog As Form = DialogOf(W.menuItemSelectDatabase, GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic))
+	Private Sub ChooseDatabase(ByVal uDatabase As String, Optional ByVal uDialogOpen As Boolean = False)
+		Dim lType As Type = GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic)
+		Dim lDialog As Form = If(uDialogOpen, MainWindowFixture.WaitFor(Function() mProgram.OnWindow(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) lType.IsInstanceOfType(f)))), DialogOf(W.menuItemSelectDatabase, lType))
 		mProgram.OnWindow(Sub() FileNameBox(lDialog).Text = uDatabase)
 		mProgram.Answer("Open")
 	End Sub
@@ -304,18 +305,63 @@ Public Class OfflineJobTests
 		Return Nothing
 	End Function
 
-	<Fact>
-	Public Sub AnotherDatabaseChosenThroughTheMenuIsStored()
+	''' <summary>
+	''' A copy of the sample data in another folder, its database named uName and its maker Aurelia
+	''' renamed to Aurelia Nova. Returns the database.
+	''' </summary>
+	Private Function OtherDatabase(ByVal uName As String) As String
 		Dim lOther As String = Path.Combine(ProgramDir, "otherdata")
 		MakeDataFolder(lOther)
-		ChooseDatabase(Path.Combine(lOther, "dorsario.db"))
+		Dim lDatabase As String = Path.Combine(lOther, uName)
+		File.Move(Path.Combine(lOther, "dorsario.db"), lDatabase)
+		Using lConnection As New SQLite.SQLiteConnection("Data Source=" & lDatabase), lCommand As New SQLite.SQLiteCommand("UPDATE benennung SET text = @new WHERE text = @old", lConnection)
+			lConnection.Open()
+			lCommand.Parameters.AddWithValue("@new", "Aurelia Nova")
+			lCommand.Parameters.AddWithValue("@old", "Aurelia")
+			lCommand.ExecuteNonQuery()
+		End Using
+		Return lDatabase
+	End Function
+
+	''' <summary>
+	''' The chosen database's folder and name as the window stored them, and its makers in the list.
+	''' </summary>
+	Private Sub AssertDatabaseInUse(ByVal uDatabase As String)
+		Assert.NotNull(MainWindowFixture.WaitFor(Function() If(Texts(W.cbHersteller).Contains("Aurelia Nova"), "", Nothing)))
+		Dim lSettings = StoredByTheWindow().clientSettings
+		Assert.Equal({Path.GetDirectoryName(uDatabase), Path.GetFileName(uDatabase)}, {lSettings.dataDir, lSettings.databaseFile})
+	End Sub
+
+	<Fact>
+	Public Sub AnotherDatabaseChosenThroughTheMenuIsStoredAndReadByTheLists()
+		Dim lDatabase As String = OtherDatabase("kunde3.db")
 		Try
-			Assert.Equal({lOther, "dorsario.db"}, MainWindowFixture.WaitFor(Function()
-																			   Dim lSettings = StoredByTheWindow().clientSettings
-																			   Return If(lSettings.dataDir = lOther, {lSettings.dataDir, lSettings.databaseFile}, Nothing)
-																		   End Function))
+			ChooseDatabase(lDatabase)
+			AssertDatabaseInUse(lDatabase)
 		Finally
 			ChooseDatabase(Path.Combine(ProgramDir, "data", "dorsario.db"))
+		End Try
+		Assert.Contains("Aurelia", Texts(W.cbHersteller))
+	End Sub
+
+	''' <summary>
+	''' The start's initialisation, as the window runs it, without data/dorsario.db: the program
+	''' asks for the database, and one chosen in another folder is taken.
+	''' </summary>
+	<Fact>
+	Public Sub StartWithoutItsDatabaseTakesOneChosenInAnotherFolder()
+		Dim lDatabase As String = OtherDatabase("kunde4.db")
+		Dim lOwn As String = Path.Combine(ProgramDir, "data", "dorsario.db")
+		File.Move(lOwn, lOwn & ".away")
+		Try
+			Dim lStart As IAsyncResult = W.BeginInvoke(New Action(Sub() W.InitialRettungsdatenblaetter(True)))
+			Assert.Equal(New dorsario.exceptions.ClientDatabaseNotFoundException("").MessageTitle, mProgram.Answer("OK"))
+			ChooseDatabase(lDatabase, True)
+			mProgram.EndCall(lStart)
+			AssertDatabaseInUse(lDatabase)
+		Finally
+			File.Move(lOwn & ".away", lOwn)
+			ChooseDatabase(lOwn)
 		End Try
 	End Sub
 
