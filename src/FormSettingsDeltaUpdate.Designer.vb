@@ -55,6 +55,7 @@ Partial Class FormSettingsDeltaUpdate
         'btOK
         '
         resources.ApplyResources(Me.btOK, "btOK")
+        Me.btOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btOK.Name = "btOK"
         Me.btOK.UseVisualStyleBackColor = True
         '

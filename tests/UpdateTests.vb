@@ -387,6 +387,31 @@ Public Class UpdateStartTests
 	End Sub
 
 	''' <summary>
+	''' Settings > data update settings confirmed with a click on OK, here for the stored "on
+	''' exit": the main window takes keys again (its menu opens the dialog once more), it can be
+	''' closed, and closing it runs the update.
+	''' </summary>
+	<Fact>
+	Public Sub UpdateSettingsConfirmedWithOkGiveTheMainWindowBack()
+		Using lServer As New StandInServer("server-settings"), lProgram As Process = StartProgram(lServer, "application-exit", Now.AddMinutes(-1))
+			Try
+				TypeInto("BRADALIN$", "alt+e Up Up Return")
+				Dim lOk As String = MainWindowFixture.WaitFor(Function() WindowIds("^OK$").FirstOrDefault(), 30)
+				Assert.True(lOk IsNot Nothing, "no dialog with OK")
+				XDoTool(mDisplay, "mousemove --window " & lOk & " 10 10 click 1")
+				Assert.NotNull(MainWindowFixture.WaitFor(Function() If(WindowIds("^OK$").Length = 0, "", Nothing)))
+				TypeInto("BRADALIN$", "alt+e Up Up Return")
+				TypeInto("^Einstellungen Datenaktualisierung$", "Escape")
+				Assert.False(CardArrives(3))
+				TypeInto("BRADALIN$", "alt+F4")
+				Assert.True(CardArrives(60))
+			Finally
+				If Not lProgram.HasExited Then lProgram.Kill()
+			End Try
+		End Using
+	End Sub
+
+	''' <summary>
 	''' With the last update 30 days back the start shows the reminder: "now" updates at once,
 	''' "on exit" when the main window is closed, "cancel" ends the program without an update.
 	''' </summary>
