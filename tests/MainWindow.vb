@@ -56,6 +56,20 @@ Public Class MainWindowFixture
 	End Sub
 
 	''' <summary>
+	''' A window left open before (a message, a result) is closed as its user closes it, and the
+	''' main window is active again.
+	''' </summary>
+	Public Sub CloseOtherWindows()
+		OnWindow(Sub()
+					 For Each lOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot Window AndAlso f.Visible).ToList()
+						 lOpen.Close()
+					 Next
+					 Window.Activate()
+				 End Sub)
+		WaitUntilActive()
+	End Sub
+
+	''' <summary>
 	''' Waits until uCondition gives a value other than Nothing, at most uSeconds.
 	''' </summary>
 	Public Shared Function WaitFor(Of T As Class)(ByVal uCondition As Func(Of T), Optional ByVal uSeconds As Integer = 10) As T

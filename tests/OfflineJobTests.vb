@@ -27,14 +27,7 @@ Public Class OfflineJobTests
 		W = uProgram.Window
 		' What the window runs for a test runs in the test's culture; the program's own is German.
 		Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
-		' A window left open before (a message, a result) is closed as its user closes it.
-		mProgram.OnWindow(Sub()
-							  For Each lOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot W AndAlso f.Visible).ToList()
-								  lOpen.Close()
-							  Next
-							  W.Activate()
-						  End Sub)
-		mProgram.WaitUntilActive()
+		mProgram.CloseOtherWindows()
 		mProgram.OnWindow(Sub() W.btnResetManualSelection.PerformClick())
 	End Sub
 

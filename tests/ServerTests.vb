@@ -62,6 +62,7 @@ Public Class ServerTests
 
 	Public Sub New(ByVal uWindow As MainWindowFixture)
 		mWindow = uWindow
+		mWindow.CloseOtherWindows()
 		' Calls on the window's thread run with this thread's culture; the program's settings
 		' need a specific one (the window's own is de-DE).
 		CultureInfo.CurrentCulture = New CultureInfo("de-DE")
@@ -196,10 +197,12 @@ Public Class ServerTests
 									 w.cbLicenseNumberAutoFormat.Checked = lPlate(0) <> "M XY 987"
 									 w.tbVehicleLicenceNumber.Text = ""
 									 w.Activate()
+								 End Sub)
+				mWindow.WaitUntilActive()
+				mWindow.OnWindow(Sub()
 									 w.tbVehicleLicenceNumber.Focus()
 									 w.tbVehicleLicenceNumber.SelectionStart = 0
 								 End Sub)
-				mWindow.WaitUntilActive()
 				XDoTool(Environment.GetEnvironmentVariable("DISPLAY"), "type --delay 100 """ & lPlate(0) & """")
 				Assert.NotNull(MainWindowFixture.WaitFor(Function() If(mWindow.OnWindow(Function() w.tbVehicleLicenceNumber.Text.Replace(" ", "")) = lPlate(0).Replace(" ", ""), "", Nothing)))
 				Dim lSearch As IAsyncResult = Click(Sub() w.btnLicenseSearch.PerformClick())
