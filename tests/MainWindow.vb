@@ -101,6 +101,13 @@ Public Class MainWindowFixture
 	End Function
 
 	''' <summary>
+	''' Keys and clicks as the user gives them on the window's display (xdotool), to the focused window.
+	''' </summary>
+	Public Sub PressKeys(ByVal uArguments As String)
+		XDoTool(Environment.GetEnvironmentVariable("DISPLAY"), uArguments)
+	End Sub
+
+	''' <summary>
 	''' Answers the open form uForm on the display as the user does (xdotool): a click in the middle
 	''' of its button uButtonText, or uKey pressed. Waits for the form to close and returns its text.
 	''' </summary>
@@ -109,7 +116,7 @@ Public Class MainWindowFixture
 		Assert.True(lButton IsNot Nothing, "no button '" & uButtonText & "'")
 		Dim lText As String = OnWindow(Function() uForm.Text)
 		Dim lCentre As Drawing.Point = OnWindow(Function() lButton.PointToScreen(New Drawing.Point(lButton.Width \ 2, lButton.Height \ 2)))
-		XDoTool(Environment.GetEnvironmentVariable("DISPLAY"), If(uKey Is Nothing, "mousemove " & lCentre.X & " " & lCentre.Y & " click 1", "key " & uKey))
+		PressKeys(If(uKey Is Nothing, "mousemove " & lCentre.X & " " & lCentre.Y & " click 1", "key " & uKey))
 		Assert.True(WaitFor(Function() If(OnWindow(Function() uForm.Visible), Nothing, "")) IsNot Nothing, "'" & lText & "' still open after " & If(uKey, "a click on " & uButtonText))
 		Return lText
 	End Function

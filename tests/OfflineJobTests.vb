@@ -87,10 +87,11 @@ Public Class OfflineJobTests
 	End Sub
 
 	''' <summary>
-	''' Starts a menu item that shows a dialog and returns the open dialog of type uType.
+	''' Starts a menu item that shows a dialog (none: the dialog is coming already) and returns the
+	''' open dialog of type uType.
 	''' </summary>
 	Private Function DialogOf(ByVal uItem As ToolStripItem, ByVal uType As Type) As Form
-		W.BeginInvoke(New Action(Sub() uItem.PerformClick()))
+		If uItem IsNot Nothing Then W.BeginInvoke(New Action(Sub() uItem.PerformClick()))
 		Return MainWindowFixture.WaitFor(Function() mProgram.OnWindow(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) uType.IsInstanceOfType(f))))
 	End Function
 
@@ -283,8 +284,7 @@ Public Class OfflineJobTests
 	''' Chooses uDatabase in the file dialog of Settings > database, or in the one open already.
 	''' </summary>
 	Private Sub ChooseDatabase(ByVal uDatabase As String, Optional ByVal uDialogOpen As Boolean = False)
-		Dim lType As Type = GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic)
-		Dim lDialog As Form = If(uDialogOpen, MainWindowFixture.WaitFor(Function() mProgram.OnWindow(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) lType.IsInstanceOfType(f)))), DialogOf(W.menuItemSelectDatabase, lType))
+		Dim lDialog As Form = DialogOf(If(uDialogOpen, Nothing, W.menuItemSelectDatabase), GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic))
 		mProgram.OnWindow(Sub() FileNameBox(lDialog).Text = uDatabase)
 		mProgram.Answer("Open")
 	End Sub

@@ -203,7 +203,7 @@ Public Class ServerTests
 									 w.tbVehicleLicenceNumber.Focus()
 									 w.tbVehicleLicenceNumber.SelectionStart = 0
 								 End Sub)
-				XDoTool(Environment.GetEnvironmentVariable("DISPLAY"), "type --delay 100 """ & lPlate(0) & """")
+				mWindow.PressKeys("type --delay 100 """ & lPlate(0) & """")
 				Assert.NotNull(MainWindowFixture.WaitFor(Function() If(mWindow.OnWindow(Function() w.tbVehicleLicenceNumber.Text.Replace(" ", "")) = lPlate(0).Replace(" ", ""), "", Nothing)))
 				Dim lSearch As IAsyncResult = Click(Sub() w.btnLicenseSearch.PerformClick())
 				' The sample data holds two vehicles for 0005 / XYZ: they are chosen by hand.

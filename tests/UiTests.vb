@@ -102,9 +102,9 @@ Public Class UiTests
 								  mWindow.btnResetManualSelection.PerformClick()
 								  mWindow.textRescueCardId.Focus()
 							  End Sub)
-			PressKeys("type --delay 50 010230045")
+			mFixture.PressKeys("type --delay 50 010230045")
 			Assert.Equal("01-023-0045", MainWindowFixture.WaitFor(Function() mFixture.OnWindow(Function() If(mWindow.textRescueCardId.Text = "01-023-0045", "01-023-0045", Nothing)), 5))
-			PressKeys("key Return")
+			mFixture.PressKeys("key Return")
 			AssertViewerOpened("de-01-023-0045.pdf")
 		Finally
 			SetAutoOpenRescueCard(False)
@@ -155,13 +155,6 @@ Public Class UiTests
 			mFixture.OnWindow(Sub() File.WriteAllText(lSettingsFile, lSettings))
 		End Try
 		mFixture.OnWindow(Sub() mWindow.Activate())
-	End Sub
-
-	''' <summary>
-	''' Keys as the user presses them on the display (xdotool), to the focused window.
-	''' </summary>
-	Private Sub PressKeys(ByVal uArguments As String)
-		XDoTool(Environment.GetEnvironmentVariable("DISPLAY"), uArguments)
 	End Sub
 
 	''' <summary>
