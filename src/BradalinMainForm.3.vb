@@ -277,8 +277,10 @@ Partial Public Class BradalinMainForm
                 Me.Show()
             End If
         Catch ex As Exception
-
-
+            ' Shown as a failed update is: with a message, and the window comes back.
+            Dim uke As New exceptions.UnknownException(ex.GetBaseException.StackTrace.ToString)
+            uke.showMessage(MsgBoxStyle.Exclamation, False)
+            Me.Show()
         End Try
 
 
@@ -499,9 +501,12 @@ Partial Public Class BradalinMainForm
                     ex.showMessage()
                 End If
 
+            Finally
+                ' Released on every path, also an unexpected exception, so later selections are
+                ' not ignored.
+                SuchbaumAuswahlSemaphor = False
             End Try
 
-            SuchbaumAuswahlSemaphor = False
             Util.writeToLog(Util.logMessageAction.LEAVE, "")
         End If
 

@@ -281,7 +281,7 @@ Partial Public Class BradalinMainForm
                     Dim currentComboBox As ComboBox = CType(currentControl, ComboBox)
                     ' The pipe delimiters make only whole, case-insensitive names match, so other
                     ' combo boxes on the form are never dropped down.
-                    If "|cbHersteller|cbHaupttyp|cbMotorAv|cbKarosserieAv|cbSonstigeAv1|cbSonstigeAv2|".ToLower.Contains("|" + currentComboBox.Name.ToLower + "|") And currentComboBox.Items.Count > -1 Then
+                    If "|cbHersteller|cbHaupttyp|cbMotorAv|cbKarosserieAv|cbSonstigeAv1|cbSonstigeAv2|".ToLower.Contains("|" + currentComboBox.Name.ToLower + "|") And currentComboBox.Items.Count > 0 Then
                         writeToLog(logMessageAction.log, "Drop combobox control '" & currentComboBox.Name & "' down")
                         currentComboBox.DroppedDown = True
                     Else

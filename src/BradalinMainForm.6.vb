@@ -276,7 +276,13 @@ Partial Public Class BradalinMainForm
                 vehiclePicturedSkalierungX = 3.1 * vehiclePicturedSkalierung
                 myImagePosY = 0
                 vehiclePicturedSkalierungY = 1.9 * vehiclePicturedSkalierung
-                VehicleImagesPictureBox.CreateGraphics().Clear(Color.White)
+                Using lPictureBoxGraphics As Graphics = VehicleImagesPictureBox.CreateGraphics()
+                    lPictureBoxGraphics.Clear(Color.White)
+                End Using
+                ' The bitmaps of the last load are released, and with them their files.
+                For Each lOldImage As Bitmap In mVehicleBitmapDictionary.Keys
+                    lOldImage.Dispose()
+                Next
                 mVehicleBitmapDictionary = New Dictionary(Of Bitmap, Rectangle)
                 lastFm_ro_lfnr = Nothing
                 Dim vehicleImagingSearchSplit() As String
@@ -340,7 +346,11 @@ Partial Public Class BradalinMainForm
             For Each vehicleImage As Bitmap In mVehicleBitmapDictionary.Keys
                 vehiclePictureGraphics.DrawImage(vehicleImage, mVehicleBitmapDictionary.Item(vehicleImage))
             Next
+            vehiclePictureGraphics.Dispose()
+            ' The picture drawn before is released once the box shows the new one.
+            Dim lPreviousPicture As Image = VehicleImagesPictureBox.Image
             VehicleImagesPictureBox.Image = vehiclePicture
+            If lPreviousPicture IsNot Nothing Then lPreviousPicture.Dispose()
             vehiclePictureSize = New Size(vehiclePictureWidth, vehiclePictureHeight)
             VehicleImagesPictureBox.Size = vehiclePictureSize
         Else
@@ -603,14 +613,13 @@ Partial Public Class BradalinMainForm
             mSettingsManager.addOrReplaceUserConfiguration(userConfig)
 
             Try
-                ' If no legal notice is found, the rescue card refill is skipped, because the
-                ' exception leaves the Try first. Other exceptions from either call are not caught
-                ' here.
+                ' A maker without legal notice still gets its rescue card list refilled below.
+                ' Other exceptions from either call are not caught here.
                 fillLegalNoticeList()
-                fillRescueCardListAndOpenPdf()
             Catch mlne As MissingLegalNoticeException
 
             End Try
+            fillRescueCardListAndOpenPdf()
         End If
         Me.menuSettings.HideDropDown()
     End Sub

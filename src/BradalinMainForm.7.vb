@@ -228,7 +228,12 @@ Partial Public Class BradalinMainForm
 		' DatabaseSetting. The host is created only when the global setting is enabled.
 		If mSettingsManager.getGlobalSetting().enabled Then
 			utility.Util.writeToLog(utility.Util.logMessageAction.LOG, "BRADALIN Client Services start (Port=" & mSettingsManager.getGlobalSetting().port & ", enabled=" & mSettingsManager.getGlobalSetting().enabled)
-			mBradalinClientServiceHost = New clientservices.BradalinClientServiceHost(mClientDatabase, mSettingsManager, mApplicationSettings, mDorsarioMainForm, mSettingsManager.getGlobalSetting().port)
+			Try
+				mBradalinClientServiceHost = New clientservices.BradalinClientServiceHost(mClientDatabase, mSettingsManager, mApplicationSettings, mDorsarioMainForm, mSettingsManager.getGlobalSetting().port)
+			Catch ex As Exception
+				' Logged only: the start asks the user after its own try of the service.
+				utility.Util.writeToLog(utility.Util.logMessageAction.EXCEPTION, "BRADALIN Client Services not started" & vbNewLine & ex.ToString)
+			End Try
 
 		Else
 			utility.Util.writeToLog(utility.Util.logMessageAction.LOG, "BRADALIN Client Services NOT started (Port=" & mSettingsManager.getGlobalSetting().port & ", enabled=" & mSettingsManager.getGlobalSetting().enabled)
@@ -378,6 +383,7 @@ Partial Public Class BradalinMainForm
 		End If
 
 		formDataLanguagePriority.ShowDialog()
+		formDataLanguagePriority.Dispose()
 
 	End Sub
 
@@ -455,7 +461,7 @@ Partial Public Class BradalinMainForm
 		Select Case Me.ActiveControl.Name
 			' if data entry order is modfied, this case will be obsolete
 			Case cbHersteller.Name, cbHaupttyp.Name, cbMotorAv.Name, cbKarosserieAv.Name, cbSonstigeAv1.Name, cbSonstigeAv2.Name
-				If e.KeyCode = Keys.Tab And Keys.Alt Then
+				If e.KeyCode = Keys.Tab And e.Alt Then
 					gFormFocusLost = True
 				ElseIf e.KeyCode = Keys.Tab Or e.KeyCode = Keys.Tab And Keys.Shift Or e.KeyCode = Keys.Enter Then
 					gFormFocusLost = False
@@ -645,18 +651,21 @@ Partial Public Class BradalinMainForm
 		Try
 			AddMessageFilter()
 			Dim searchIndex As Integer = 0
-			Dim hsnTsn As String = tbVehicleLicenceNumber.Text
-			' The input must be exactly seven characters; the first four and the last three are
-			' passed separately.
+			Dim hsnTsn As String = tbVehicleLicenceNumber.Text.Trim()
+			' The trimmed input must be exactly seven characters; the first four and the last three
+			' are passed separately.
 			If hsnTsn.Trim().Length <> 7 Then
 				MsgBox("Eingegebener Wert hat nicht die für eine HSN-TSN-Eingabe notwendigen 7 Zeichen!", MsgBoxStyle.Critical)
 			Else
 				setVehicleDataFromDatabase(hsnTsn.Substring(0, 4), hsnTsn.Substring(4, 3), 0, "Testkraftstoff lokale HSN-TSN-Suche", "Test-VIN lokale Suche")
 			End If
 		Catch ex As Exception
+			' Unexpected exceptions are shown with the base exception's stack trace.
+			Dim uke As New exceptions.UnknownException(ex.GetBaseException.StackTrace.ToString)
+			uke.showMessage(MsgBoxStyle.Exclamation, False)
 		End Try
 		' This runs after the Try block, so the message filter is removed even when the search
-		' throws. Exceptions in the search are swallowed.
+		' throws.
 		RemoveMessageFilter()
 	End Sub
 

@@ -164,6 +164,8 @@ Partial Public Class BradalinMainForm
                 End If
             End If
         Catch ex
+            uke = New exceptions.UnknownException(ex.GetBaseException.StackTrace.ToString)
+            uke.showMessage(MsgBoxStyle.Exclamation, False)
         End Try
 
         RemoveMessageFilter()
@@ -282,7 +284,7 @@ Partial Public Class BradalinMainForm
                         Throw New exceptions.ResultUniqueException(mDorsarioDataList(0).getFzaCode, mDorsarioDataList(0).getHstCode, mDorsarioDataList(0).getLfnr)
                     End If
                     RemoveHandler cbHaupttyp.SelectedIndexChanged, AddressOf SuchbaumIndexChanged
-                    SuchbaumAuswahlHaupttyp(currentHerstName, sbaIncludeAll, True, Nothing)
+                    SuchbaumAuswahlHaupttyp(CType(cbHersteller.Items(cbHersteller.SelectedIndex), Hersteller).getHstCode, sbaIncludeAll, True, Nothing)
                     AddHandler cbHaupttyp.SelectedIndexChanged, AddressOf SuchbaumIndexChanged
 
                     fillAvFilter()
@@ -350,10 +352,15 @@ Partial Public Class BradalinMainForm
                 mrce.showMessage()
             End Try
 
+        Finally
+            ' Reached on every path, also after an exception that no catch above names; the
+            ' selection handlers detached above are attached again, once each.
+            RemoveHandler cbHersteller.SelectedIndexChanged, AddressOf SuchbaumIndexChanged
+            AddHandler cbHersteller.SelectedIndexChanged, AddressOf SuchbaumIndexChanged
+            RemoveHandler cbHaupttyp.SelectedIndexChanged, AddressOf SuchbaumIndexChanged
+            AddHandler cbHaupttyp.SelectedIndexChanged, AddressOf SuchbaumIndexChanged
+            GetVehicleDataSemaphor = False
         End Try
-
-        ' Reached after both the manual-selection path and the unique-result path.
-        GetVehicleDataSemaphor = False
 
     End Sub
 

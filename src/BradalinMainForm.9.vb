@@ -318,7 +318,7 @@ Partial Public Class BradalinMainForm
                         lLicenseNumber = lLicenseNumber & lLicenseNumberArray(1).PadRight(2, " ")
                     End If
                     lLicenseNumber = lLicenseNumber & lLicenseNumberArray(2).PadLeft(4, " ")
-                Else
+                ElseIf lLicenseNumberArray.Length > 1 Then
                     lLicenseNumber = lLicenseNumber & lLicenseNumberArray(1).PadLeft(6, " ")
                 End If
             End If
@@ -386,6 +386,7 @@ Partial Public Class BradalinMainForm
         If uComboBoxWidth > 0 Then uComboBox.Width = uComboBoxWidth
         ' The drop-down is never narrower than the box itself.
         uComboBox.DropDownWidth = Math.Max(uComboBox.Width + 0, lMaxWidth)
+        g.Dispose()
     End Sub
 
     Private Sub setToolTipFormSuchbaumCombo(ByVal uComboBox As System.Windows.Forms.ComboBox, ByVal uToolTip As System.Windows.Forms.ToolTip)

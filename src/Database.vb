@@ -62,8 +62,8 @@ Friend Module Database
 
         ''' <summary>
         ''' Opens the file without a password first. If that throws for any reason, connectToDb
-        ''' is called again with isEncrypted set. An exception from the second call reaches the
-        ''' caller.
+        ''' is called again with isEncrypted set, and makes the memory copy anew. An exception from
+        ''' the second call reaches the caller.
         ''' </summary>
         Public Sub New(ByVal uDbFileName As String, ByVal uLanguageOrder As LanguageList, Optional ByVal uForceReconnect As Boolean = False)
             Dim isEncrypted As Boolean = False
@@ -71,7 +71,7 @@ Friend Module Database
                 connectToDb(uDbFileName, uLanguageOrder, uForceReconnect, isEncrypted)
             Catch ex As Exception
                 isEncrypted = True
-                connectToDb(uDbFileName, uLanguageOrder, uForceReconnect, isEncrypted)
+                connectToDb(uDbFileName, uLanguageOrder, True, isEncrypted)
             End Try
         End Sub
 
@@ -97,10 +97,13 @@ Friend Module Database
                     ' SetPassword has to come before Open for an encrypted file.
                     mClientDbFileConnection.SetPassword(vPassword)
                 End If
-                mClientDbFileConnection.Open()
-                ' A page count of -1 copies all pages in one step, with no progress callback.
-                mClientDbFileConnection.BackupDatabase(mClientDbMemoryConnection, "main", "main", -1, Nothing, 0)
-                mClientDbFileConnection.Close()
+                Try
+                    mClientDbFileConnection.Open()
+                    ' A page count of -1 copies all pages in one step, with no progress callback.
+                    mClientDbFileConnection.BackupDatabase(mClientDbMemoryConnection, "main", "main", -1, Nothing, 0)
+                Finally
+                    mClientDbFileConnection.Close()
+                End Try
                 Using vClientDbMemoryCommand As System.Data.Common.DbCommand = mClientDbMemoryConnection.CreateCommand
                     ' The indexes are built on the in-memory copy and follow the column order
                     ' of the WHERE clauses used below. IF NOT EXISTS keeps this from failing
@@ -178,10 +181,12 @@ Friend Module Database
                 mSQLcommand.CommandText = sql
                 mSQLreader = mSQLcommand.ExecuteReader
                 mResult.Load(mSQLreader)
-                mSQLcommand.Dispose()
             Catch ex As Exception
                 Dim excp = New DatabaseException(ex.ToString)
                 excp.showMessage(MsgBoxStyle.Exclamation, False)
+            Finally
+                If mSQLreader IsNot Nothing Then mSQLreader.Close()
+                If mSQLcommand IsNot Nothing Then mSQLcommand.Dispose()
             End Try
 
             Util.writeToLog(Util.logMessageAction.SQL, vMethodName.Substring(0, 40) & "   " & "Elements: " & mResult.Rows.Count)
@@ -203,10 +208,12 @@ Friend Module Database
                 mSQLcommand.Parameters.AddRange(uParameters)
                 mSQLreader = mSQLcommand.ExecuteReader
                 mResult.Load(mSQLreader)
-                mSQLcommand.Dispose()
             Catch ex As Exception
                 Dim excp = New DatabaseException(ex.ToString)
                 excp.showMessage(MsgBoxStyle.Exclamation, False)
+            Finally
+                If mSQLreader IsNot Nothing Then mSQLreader.Close()
+                If mSQLcommand IsNot Nothing Then mSQLcommand.Dispose()
             End Try
 
             Util.writeToLog(Util.logMessageAction.SQL, vMethodName.Substring(0, 40) & "   " & "Elements: " & mResult.Rows.Count)
@@ -229,7 +236,7 @@ Friend Module Database
         ''' <summary>
         ''' Writes to the database file through its own connection, not to the in-memory copy.
         ''' An open ClientDatabase sees the change only after a forced reconnect. Failures are
-        ''' only logged, and the caller is not told.
+        ''' only logged, and the caller is not told; the connection is closed either way.
         ''' </summary>
         Public Shared Sub dbWrite(ByVal sql As String, ByVal databaseFilename As String)
             Util.writeToLog(Util.logMessageAction.ENTER, "SQL-Statement=" & vbNewLine & "    " & sql)
@@ -243,10 +250,11 @@ Friend Module Database
                 vClientDbMemoryCommand = vClientDbMemoryConnection.CreateCommand
                 vClientDbMemoryCommand.CommandText = sql
                 vClientDbMemoryCommand.ExecuteNonQuery()
-                vClientDbMemoryCommand.Dispose()
-                vClientDbMemoryConnection.Close()
             Catch ex As Exception
                 Util.writeToLog(Util.logMessageAction.EXCEPTION, vbNewLine & ex.StackTrace)
+            Finally
+                If vClientDbMemoryCommand IsNot Nothing Then vClientDbMemoryCommand.Dispose()
+                vClientDbMemoryConnection.Close()
             End Try
         End Sub
 
@@ -522,6 +530,7 @@ Friend Module Database
                 VehicleRescueInfoList = GetRescueSheetVehicleList(hsn, tsn, mAvVectorFilterList, motorAvCodeFilterList, karosserieCodeFilterList, av1CodeFilterList, av2CodeFilterList, False, Nothing, String.Empty, Lang)
                 Return VehicleRescueInfoList
             Catch ex As Exception
+                Util.writeToLog(Util.logMessageAction.EXCEPTION, vbNewLine & ex.StackTrace)
                 Return New List(Of vehicleAndRescueSheetDataType)
             End Try
 
@@ -675,9 +684,12 @@ Friend Module Database
                         ' matchCntLst must lose its entry first, because its position is
                         ' looked up in avCodesAVsTyplst, which no longer holds remOmit after
                         ' the next line. Removing from both at the same position keeps the two
-                        ' lists aligned.
-                        matchCntLst.RemoveAt(avCodesAVsTyplst.IndexOf(remOmit))
-                        avCodesAVsTyplst.Remove(remOmit)
+                        ' lists aligned. A row that never became a candidate (no match) is
+                        ' in neither list.
+                        If avCodesAVsTyplst.Contains(remOmit) Then
+                            matchCntLst.RemoveAt(avCodesAVsTyplst.IndexOf(remOmit))
+                            avCodesAVsTyplst.Remove(remOmit)
+                        End If
                     Next
                 End If
 
@@ -707,11 +719,11 @@ Friend Module Database
             Else
                 Dim MaxCntr As Integer = 0
                 Dim IsMaxGrtr As Boolean = False
-                ' IsMaxGrtr becomes True only when a count exceeds an earlier positive
-                ' maximum. Counts {2,3,1} keep only the row with 3. Counts {3,2} leave
-                ' IsMaxGrtr False, and both rows are kept.
+                ' IsMaxGrtr becomes True when a count differs from an earlier positive
+                ' maximum, in whichever order. Counts {2,3,1} and {3,2} keep only the rows
+                ' with the highest count; equal counts keep all rows.
                 For Each MtCntr As Integer In matchCntLst
-                    If MtCntr > MaxCntr And Not MaxCntr = 0 Then
+                    If MtCntr <> MaxCntr And Not MaxCntr = 0 Then
                         IsMaxGrtr = True
                     End If
                     If MtCntr > MaxCntr Then

@@ -261,6 +261,7 @@ Public Class DorsarioSettings
                        ByVal uServerTimeout As Integer)
             databaseFile = uDatabaseFile
             rescuecardLanguagelist = uRescuecardLanguagelist
+            dorsarioDataLanguagelist = uDorsarioDataLanguagelist
             updateDir = uUpdateDir
             dataDir = uDataDir
             updateType = uUpdateType

@@ -104,8 +104,9 @@ Public Class FormSettingsDeltaUpdate
     '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
     '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
     Private Sub handleUpdateTypeSelect()
-        ' update weekday
-        If mSettingsManager.getSettings().clientSettings.updateWeekday Is Nothing OrElse mSettingsManager.getSettings().clientSettings.updateWeekday.Trim.Equals("") Then
+        ' update weekday: the stored one is selected only while Load runs, so a weekday the user
+        ' picked stays when the update type changes afterwards.
+        If Not mInitialize OrElse mSettingsManager.getSettings().clientSettings.updateWeekday Is Nothing OrElse mSettingsManager.getSettings().clientSettings.updateWeekday.Trim.Equals("") Then
         Else
             Dim day As Integer
             ' Stored weekday 1 is Monday and 7 is Sunday. Values outside that range leave the
@@ -183,8 +184,9 @@ Public Class FormSettingsDeltaUpdate
                 mSettingsManager.setUpdateTime(Me.dtUpdateTime.Value.ToString("HH:mm"))
                 ' only if type is weekly, a weekday is importent
                 If Me.cbUpdateType.SelectedItem.Key = "weekly" Then
-                    ' Update weekday
-                    mSettingsManager.setUpdateWeekday(CStr(Me.cbUpdateWeekday.SelectedIndex + 1))
+                    ' Update weekday; with none picked Monday ("1") is stored, as the scheduler
+                    ' reads a missing one.
+                    mSettingsManager.setUpdateWeekday(CStr(Math.Max(Me.cbUpdateWeekday.SelectedIndex, 0) + 1))
                 End If
             End If
         End If

@@ -86,7 +86,9 @@ Public Class SettingsManager
     End Sub
 
     Public Function getScaledFontForControl(ByVal uForm As String, ByVal uControlName As String, ByVal uFontStyle As FontStyle) As Font
-        Dim lScaledFont As Font = New Font("Microsoft Sans Serif", 8 * (Math.Pow(DorsarioSettings.ScaleFactor, getUserConfiguration.appScale.scaleLevel)))
+        ' The default for a control that was not registered is scaled once, below, as a registered
+        ' font is.
+        Dim lScaledFont As Font = New Font("Microsoft Sans Serif", 8)
         Dim lStyle As FontStyle = uFontStyle
         For Each lKvp As KeyValuePair(Of String, Font) In mFormControlFontList
             If uForm + "|" + uControlName = lKvp.Key Then
@@ -133,12 +135,13 @@ Public Class SettingsManager
     ''' malformed configuration file and the original exception is dropped.
     ''' </summary>
     Public Sub Load()
+        Dim myFileStream As Stream = Nothing
         Try
             ' Einen XmlSerializer beschaffen
             Dim mySerializer As XmlSerializer = New XmlSerializer(GetType(DorsarioSettings))
 
             ' Einen Objektstrom spezifizieren
-            Dim myFileStream As Stream = File.Open(mFilename, FileMode.Open, FileAccess.Read)
+            myFileStream = File.Open(mFilename, FileMode.Open, FileAccess.Read)
 
             ' Das Objekt aus der Datei deserialisieren
             mSettings = mySerializer.Deserialize(myFileStream)
@@ -149,6 +152,9 @@ Public Class SettingsManager
 
         Catch ex As Exception
             Throw New exceptions.InvalidConfigurationException(ResourceHelper.formatMessage(My.Resources.BradalinResource.InvalidConfigurationException_malformed_configuration_file, mFilename))
+        Finally
+            ' Also closed when the file cannot be read, so a later Save can write it.
+            If myFileStream IsNot Nothing Then myFileStream.Close()
         End Try
 
     End Sub
@@ -435,9 +441,9 @@ Public Class SettingsManager
     End Sub
 
     ''' <summary>
-    ''' Matching ignores case. When no entry exists for the current Windows user, a default entry is
-    ''' appended to the in-memory list without saving and Nothing is returned. Callers that use the
-    ''' result directly need an existing entry, and the next Load drops the appended one.
+    ''' Matching ignores case; with several entries for the current Windows user the last one is
+    ''' returned. When no entry exists, a default entry is appended to the in-memory list without
+    ''' saving and returned; the next Load drops it unless it is saved before.
     ''' </summary>
     Public Function getUserConfiguration() As DorsarioSettings.UserConfiguration
         Dim lCntr As Integer
@@ -456,12 +462,14 @@ Public Class SettingsManager
         Next
 
         If lIndexToReplaceNew > -1 Then
+            lUserConfiguration = mSettings.userSettingsList(lIndexToReplaceNew)
             lUserConfiguration.validateElements()
             Return lUserConfiguration
         Else
             Dim lAppSettings = New DorsarioSettings.UserConfiguration
             mSettings.userSettingsList.Add(lAppSettings)
-            Return Nothing
+            lAppSettings.validateElements()
+            Return lAppSettings
         End If
     End Function
 
@@ -695,10 +703,12 @@ Public Class SettingsManager
             Throw New exceptions.DataDirNotFoundException(uDataDir)
         End Try
 
-        ' Saved whatever uSaveSettings says, and before the subfolder check, so a directory that
-        ' then fails that check is already stored.
-        mSettings.clientSettings = lSettings
-        Save(mSettings)
+        ' Saved with uSaveSettings before the subfolder check, so a directory that then fails that
+        ' check is already stored.
+        If uSaveSettings Then
+            mSettings.clientSettings = lSettings
+            Save(mSettings)
+        End If
 
         Try
             validateDataOrUpdateDirectoryStructure(Util.getFullDirectoryName(lSettings.dataDir), uCreateSubDirs)
@@ -709,7 +719,7 @@ Public Class SettingsManager
     End Sub
 
     Public Sub setUpdateDir(ByVal uUpdateDir As String, ByVal uCreateMissingSubdirs As Boolean)
-        validateUpdateDir(uUpdateDir, True, True)
+        validateUpdateDir(uUpdateDir, True, uCreateMissingSubdirs)
     End Sub
 
     Public Sub validateUpdateDir(ByVal uUpdateDir As String, Optional ByVal uSaveSettings As Boolean = False, Optional ByVal uCreateSubDirs As Boolean = True)
@@ -747,7 +757,7 @@ Public Class SettingsManager
             If uCreateMissingSubdirs Then
                 Directory.CreateDirectory(Path.Combine(uDirectory, "image"))
             Else
-                Throw New DirectoryNotFoundException(Path.Combine(uDirectory, "image"))
+                Throw New exceptions.BradalinDirectoryNotFoundException(Path.Combine(uDirectory, "image"))
             End If
         End If
 
@@ -755,7 +765,7 @@ Public Class SettingsManager
             If uCreateMissingSubdirs Then
                 Directory.CreateDirectory(Path.Combine(uDirectory, "pdf"))
             Else
-                Throw New DirectoryNotFoundException(Path.Combine(uDirectory, "pdf"))
+                Throw New exceptions.BradalinDirectoryNotFoundException(Path.Combine(uDirectory, "pdf"))
             End If
         End If
     End Sub
@@ -1040,12 +1050,11 @@ Public Class SettingsManager
 
 
     ''' <summary>
-    ''' Constructing a SettingsManager re-runs init. That resets the shared file name to
-    ''' settings.xml, reloads the shared settings from disk and empties the shared font list, so
-    ''' this call affects every other instance too.
+    ''' Reads the shared settings this instance uses; the file name and the font list stay as
+    ''' they are.
     ''' </summary>
     Public Function getLanguageOrderFromSettings()
-        Dim lSettingsManager As New SettingsManager
+        Dim lSettingsManager As SettingsManager = Me
         Dim lLanguagePriority As Array = lSettingsManager.getUserConfiguration().dataLanguagePriority.lang
         Return lLanguagePriority
     End Function

@@ -47,9 +47,9 @@ Public Class WTSClientService
     Public Const WTS_CURRENT_SESSION As Integer = -1
 
     'Private declarations to access the Windows API in order to determine the client IP
-    Private Declare Function GetCurrentProcessId Lib "Kernel32.dll" () As Long
+    Private Declare Function GetCurrentProcessId Lib "Kernel32.dll" () As Integer
     Private Declare Sub CopyMemory Lib "kernel32" Alias "RtlMoveMemory" (ByVal Destination As Object, ByVal Source As Object, ByVal length As Long)
-    Private Declare Sub ProcessIdToSessionId Lib "Kernel32.dll" (ByVal lngPID As Long, ByRef lngSID As Long)
+    Private Declare Sub ProcessIdToSessionId Lib "Kernel32.dll" (ByVal lngPID As Integer, ByRef lngSID As Integer)
 
     Private Declare Sub WTSFreeMemory Lib "wtsapi32.dll" (ByVal pMemory As IntPtr)
     ''' <summary>
@@ -82,8 +82,8 @@ Public Class WTSClientService
 
     Public Shared Function GetWTSClientIPAddress() As String
 
-        Dim currentProcessID As Long
-        Dim sessionID As Long
+        Dim currentProcessID As Integer
+        Dim sessionID As Integer
         Dim ppBufferPtr As Long
         Dim infoPtr As Long
         Dim locPtr As Long
@@ -116,10 +116,12 @@ Public Class WTSClientService
         Else
             'If there is an error, then report the last error, error value 0x57 (87) is INVALID_PARAMETER
             ppBufferStr = ""
-            Err.Raise(Err.Number, Err.Source, "Error with the wtsQuerySessionInfo command " & Err.LastDllError)
+            Err.Raise(Err.LastDllError, Err.Source, "Error with the wtsQuerySessionInfo command " & Err.LastDllError)
 
         End If
         Dim clientIPAddress As String
+        ' Only an IPv4 client address (AF_INET) has its four bytes at 2 to 5.
+        If clientADDR.AddressFamily <> Net.Sockets.AddressFamily.InterNetwork Then Return Nothing
         clientIPAddress = Trim(clientADDR.Address(2) & "." & clientADDR.Address(3) & "." & _
                           clientADDR.Address(4) & "." & clientADDR.Address(5))
 
@@ -129,7 +131,7 @@ Public Class WTSClientService
 
     ''' <summary>
     ''' Same lookup as GetWTSClientIPAddress, but returns Nothing on failure instead of raising
-    ''' an error.
+    ''' an error. Both return Nothing for a client address that is not IPv4.
     ''' </summary>
     Public Shared Function GetIPofClientSession() As String
         Dim ppBuffer As IntPtr
@@ -149,6 +151,8 @@ Public Class WTSClientService
             'Deallocate the buffer from memory
             WTSFreeMemory(ppBuffer)
 
+            ' Only an IPv4 client address (AF_INET) has its four bytes at 2 to 5.
+            If clientADDR.AddressFamily <> Net.Sockets.AddressFamily.InterNetwork Then Return Nothing
             Return clientADDR.Address(2) & "." & clientADDR.Address(3) & "." & _
                   clientADDR.Address(4) & "." & clientADDR.Address(5)
 

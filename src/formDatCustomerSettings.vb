@@ -310,10 +310,10 @@ Public Class FormDatCustomerSettings
             ' numeric, so " 1234567 " passes and "123456" fails.
             If datCustomer_datCustomerNumber.Text.Length > 0 Then
                 If datCustomer_datCustomerNumber.Text.Trim.Length <> 7 Then
-                    validateActivationKey.SetError(activationKey, "Bitte eine DAT-Kundennummer mit 7 Stellen eingeben")
+                    validateDatCustomerNumber.SetError(datCustomer_datCustomerNumber, "Bitte eine DAT-Kundennummer mit 7 Stellen eingeben")
                     Throw New exceptions.InvalidDatCustomerNumberException("DAT-Kundennummer hat ungültige Länge")
                 ElseIf Not IsNumeric(datCustomer_datCustomerNumber.Text.Trim) Then
-                    validateActivationKey.SetError(activationKey, "Die DAT-Kundennummer darf nur aus Ziffern enthalten")
+                    validateDatCustomerNumber.SetError(datCustomer_datCustomerNumber, "Die DAT-Kundennummer darf nur aus Ziffern enthalten")
                     Throw New exceptions.InvalidDatCustomerNumberException("DAT-Kundennummer darf nur Ziffern beinhalten")
                 End If
             End If
@@ -322,7 +322,7 @@ Public Class FormDatCustomerSettings
         End Try
     End Sub
     Private Sub datCustomer_datCustomerNumber_validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles datCustomer_datCustomerNumber.Validated
-        validateActivationKey.SetError(activationKey, "")
+        validateDatCustomerNumber.SetError(datCustomer_datCustomerNumber, "")
     End Sub
 
     Private Sub btOk_Click(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -71,14 +71,14 @@ Class BradalinClientService
                 If bradalinBasicVehicleIdentificationDataRequest.vehicleKey.hsnTsn IsNot Nothing And bradalinBasicVehicleIdentificationDataRequest.vehicleKey.vin Is Nothing Then
                     Dim hsnTsnStatus As Array = Nothing
                     ' hsn must be exactly 4 characters and tsn exactly 3, so 3 or 5 characters
-                    ' fail. Both must be non-null before Length is read.
-                    If bradalinBasicVehicleIdentificationDataRequest.vehicleKey.hsnTsn.hsn.Length < 4 Or bradalinBasicVehicleIdentificationDataRequest.vehicleKey.hsnTsn.hsn.Length > 4 Then
+                    ' fail; a missing one counts as empty.
+                    If Len(bradalinBasicVehicleIdentificationDataRequest.vehicleKey.hsnTsn.hsn) < 4 Or Len(bradalinBasicVehicleIdentificationDataRequest.vehicleKey.hsnTsn.hsn) > 4 Then
                         hsnTsnStatus = {"50002", "True", "1", "True", String.Empty, ClientDB.GetNotificationText(clientLanguage, "HSNExceeds")}
                         response.responseStatus = responseStatus
                         response.responseStatus.status = SetStatusCodeAndMessage(hsnTsnStatus)
                         Return response
                     End If
-                    If bradalinBasicVehicleIdentificationDataRequest.vehicleKey.hsnTsn.tsn.Length < 3 Or bradalinBasicVehicleIdentificationDataRequest.vehicleKey.hsnTsn.tsn.Length > 3 Then
+                    If Len(bradalinBasicVehicleIdentificationDataRequest.vehicleKey.hsnTsn.tsn) < 3 Or Len(bradalinBasicVehicleIdentificationDataRequest.vehicleKey.hsnTsn.tsn) > 3 Then
                         hsnTsnStatus = {"50003", "True", "1", "True", String.Empty, ClientDB.GetNotificationText(clientLanguage, "TSNExceeds")}
                         response.responseStatus = responseStatus
                         response.responseStatus.status = SetStatusCodeAndMessage(hsnTsnStatus)
@@ -123,8 +123,8 @@ Class BradalinClientService
                     End If
                 End If
 
-                ' Bestätigung durch den Benutzer
-                If ClientDB.UserInteractionRequired(searchType) Then
+                ' Bestätigung durch den Benutzer, only for a request with one vehicle key
+                If searchType.Split("-"c).Length = 1 AndAlso ClientDB.UserInteractionRequired(searchType) Then
                     If Not BradalinMainForm.DorsarioMainForm.ShowUserConfirmationDialog(clientLanguage) Then
                         Dim confirmStatus As Array = {"50000", "True", "1", "True", String.Empty, ClientDB.GetNotificationText(clientLanguage, "ClientServiceMessages")}
                         response.responseStatus = responseStatus
@@ -136,7 +136,7 @@ Class BradalinClientService
                 ' searchType collects one token per key type, joined by "-". Two tokens, such as
                 ' "HSNTSN-LICENCE" for HSN/TSN plus licence, give error 50001. A VIN never
                 ' combines, because the HSN/TSN and licence blocks run only when vin is Nothing.
-                ' The confirmation dialog has already been shown by this point.
+                ' Such a request has not asked the user.
                 If searchType.Split("-"c).Length > 1 Then
                     Dim parameterStatus As Array = {"50001", "True", "1", "True", String.Empty, ClientDB.GetNotificationText(clientLanguage, "ParameterExceedsError")}
                     response.responseStatus = responseStatus
@@ -144,8 +144,7 @@ Class BradalinClientService
                     Return response
                 Else
                     If bradalinBasicVehicleIdentificationDataRequest.externalIdType IsNot Nothing And bradalinBasicVehicleIdentificationDataRequest.clientParameterList IsNot Nothing Then
-                        ' The request values are echoed only when both are set. externalIdType is
-                        ' cleared again before the response is returned.
+                        ' The request values are echoed only when both are set.
                         response.externalIdType = bradalinBasicVehicleIdentificationDataRequest.externalIdType
                         response.clientParameterList = bradalinBasicVehicleIdentificationDataRequest.clientParameterList
                     End If
@@ -175,9 +174,8 @@ Class BradalinClientService
 
                         Case "VIN"
                             Dim sqlQuery As String = ""
-                            ' These lists live outside the loop, so every
-                            ' GetRescueSheetVehicleList call also gets the AV codes of all earlier
-                            ' vinData entries.
+                            ' These lists are emptied for each vinData entry, so every
+                            ' GetRescueSheetVehicleList call gets the AV codes of its own entry.
                             Dim motorAvCodes As List(Of Integer) = New List(Of Integer)()
                             Dim bodyAvCodes As List(Of Integer) = New List(Of Integer)()
                             Dim otherAv1Codes As List(Of Integer) = New List(Of Integer)()
@@ -194,6 +192,10 @@ Class BradalinClientService
                             If vinResponse.vinData IsNot Nothing Then
                                 For vinIndex As Integer = 0 To vinResponse.vinData.Count - 1
                                     Try
+                                        motorAvCodes.Clear()
+                                        bodyAvCodes.Clear()
+                                        otherAv1Codes.Clear()
+                                        otherAv2Codes.Clear()
                                         vehicleData = New vehicleDataType()
                                         Dim vinData As New vinDataType()
                                         Dim colours As New List(Of String)()
@@ -226,9 +228,8 @@ Class BradalinClientService
                                         End If
 
                                         Dim colour As String
-                                        ' vehicleColour must contain at least one element.
-                                        ' Otherwise this throws and the entry is skipped.
-                                        If vinResponse.vinData(vinIndex).vehicleColour(0).ToString() IsNot Nothing And Not vinResponse.vinData(vinIndex).vehicleColour(0).ToString() = String.Empty Then
+                                        ' An entry without colour gets an empty one.
+                                        If vinResponse.vinData(vinIndex).vehicleColour IsNot Nothing AndAlso vinResponse.vinData(vinIndex).vehicleColour.Length > 0 AndAlso (vinResponse.vinData(vinIndex).vehicleColour(0).ToString() IsNot Nothing And Not vinResponse.vinData(vinIndex).vehicleColour(0).ToString() = String.Empty) Then
                                             colour = vinResponse.vinData(vinIndex).vehicleColour(0).ToString()
                                         Else
                                             colour = String.Empty.ToString()
@@ -300,9 +301,8 @@ Class BradalinClientService
                             End If
                     End Select
 
-                    ' Every response that reaches this point returns an empty externalIdType,
-                    ' whatever was copied from the request.
-                    response.externalIdType = String.Empty
+                    ' A response that echoes no externalIdType returns an empty one.
+                    If response.externalIdType Is Nothing Then response.externalIdType = String.Empty
                     transactionData.responseSentTime = CDate(DateTime.Now.ToString())
                     transactionData.responseSentTimeSpecified = True
 
@@ -405,7 +405,7 @@ Class BradalinClientServiceHost
         ' und der user der url berechtigt ist
         Dim startInfo = New ProcessStartInfo("netsh", uri)
 
-        ' Als Administrator ausführen
+        ' Als Administrator ausführen; the verb takes effect only through ShellExecute
         startInfo.Verb = "runas"
 
         ' Keine Standard Ausgabe umleiten, sonst kommt es bei einer Fehlermeldung zu einem Timeout der einfriert
@@ -415,11 +415,13 @@ Class BradalinClientServiceHost
         startInfo.CreateNoWindow = True
         startInfo.WindowStyle = ProcessWindowStyle.Hidden
 
-        ' Keine ShellExecute, sonst können einzelne Eigenschaften nicht gesetzt werden
-        startInfo.UseShellExecute = False
+        ' ShellExecute, as the runas verb needs it; the window stays hidden through WindowStyle
+        startInfo.UseShellExecute = True
 
-        ' Ausführen des netsh Befehls
-        Process.Start(startInfo)
+        ' Ausführen des netsh Befehls; the host opens only once the reservation is made
+        Using netshProcess As Process = Process.Start(startInfo)
+            netshProcess.WaitForExit()
+        End Using
 
         ' The host is kept in a shared field, so one host per process. Any previous host is closed
         ' before it is replaced.
@@ -437,8 +439,8 @@ Class BradalinClientServiceHost
         ' host, as the settings read by each request need a specific culture.
         Globalization.CultureInfo.DefaultThreadCurrentCulture = Threading.Thread.CurrentThread.CurrentCulture
 
-        ' Any failure while creating or opening the host ends in the empty Catch. The caller
-        ' learns nothing, and mServiceHost may hold a host that is not open.
+        ' A failure while creating or opening the host reaches the caller, which offers to
+        ' switch the service off.
         Try
             mServiceHost = New ServiceHost(GetType(BradalinClientService), mBaseAddress)
 
@@ -459,6 +461,9 @@ Class BradalinClientServiceHost
             mServiceHost.Open()
 
         Catch exp As Exception
+            ' The host that did not open is dropped, so a later stop or start passes it.
+            If mServiceHost IsNot Nothing Then mServiceHost.Abort()
+            Throw
         End Try
     End Sub
 

@@ -36,6 +36,10 @@ Friend Class RescueCardIdTextBox
     Private Shared Function SelectObject(ByVal hdc As IntPtr, ByVal hObject As IntPtr) As IntPtr
     End Function
 
+    <DllImport("gdi32.dll", ExactSpelling:=True, SetLastError:=True)> _
+    Private Shared Function DeleteObject(ByVal hObject As IntPtr) As Boolean
+    End Function
+
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Property CaretPosition() As Integer
@@ -74,8 +78,10 @@ Friend Class RescueCardIdTextBox
                 If DrawText(lhDC, Strings.Right(Me.Text, 1), 1, lRct, DT_CALCRECT) = 0 Then Throw New Win32Exception
                 width = lRct.Right
 
-                ' The previous font is restored before the device context is released.
+                ' The previous font is restored before the device context is released, and the
+                ' font handle made by ToHfont is deleted.
                 SelectObject(lhDC, lhOldFont)
+                DeleteObject(lhFont)
                 mControlDraw.ReleaseHdc(lhDC)
                 mControlDraw.Dispose()
             End If

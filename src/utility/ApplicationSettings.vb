@@ -32,8 +32,8 @@ Namespace utility
         Protected Friend Sub New()
             ' -- get locations
             programDirectory = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
-            dataDirectory = System.IO.Path.GetFullPath(System.IO.Path.Combine(getProgramDir, "\data"))
-            updateDirectory = System.IO.Path.GetFullPath(System.IO.Path.Combine(getProgramDir, "\update"))
+            dataDirectory = System.IO.Path.GetFullPath(System.IO.Path.Combine(getProgramDir, "data"))
+            updateDirectory = System.IO.Path.GetFullPath(System.IO.Path.Combine(getProgramDir, "update"))
 
 
             ' -- set combobox for update type

@@ -9,8 +9,11 @@ Public Class ProcessHandling
     Public Shared Function checkAcrobatReaderProcessIsRunning()
         Dim isRunning As Boolean = False
 
-        acroReader.Add("AcroRd32")
-        acroReader.Add("AcroRd64")
+        ' The names are added once, on the first check.
+        If acroReader.Count = 0 Then
+            acroReader.Add("AcroRd32")
+            acroReader.Add("AcroRd64")
+        End If
 
         For Each app In acroReader
             Dim runningApps As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName(app)

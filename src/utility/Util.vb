@@ -221,14 +221,16 @@ Namespace utility
         End Function
 
         ''' <summary>
-        ''' Returns True only when the FileIOPermission demand throws SecurityException. The folder
-        ''' itself is not opened.
+        ''' Returns True when a file cannot be made in the folder; the probe file is deleted when
+        ''' it is closed.
         ''' </summary>
         Public Shared Function IsFolderLockedForWriting(ByVal uPath As String) As Boolean
-            Dim oFilePerm As New FileIOPermission(FileIOPermissionAccess.Write, uPath)
             Try
-                oFilePerm.Demand()
-            Catch e As System.Security.SecurityException
+                Using lProbe As New FileStream(Path.Combine(uPath, Path.GetRandomFileName()), FileMode.CreateNew, FileAccess.Write, FileShare.None, 1, FileOptions.DeleteOnClose)
+                End Using
+            Catch e As UnauthorizedAccessException
+                Return True
+            Catch e As IOException
                 Return True
             End Try
             Return False

@@ -1,4 +1,4 @@
-' Stands in for the Windows DLL gdi32.dll (SelectObject), reached through the native forwarder in
+' Stands in for the Windows DLL gdi32.dll (SelectObject, DeleteObject), reached through the native forwarder in
 ' stubs/user32.
 
 Namespace Win32Forms
@@ -11,6 +11,14 @@ Namespace Win32Forms
 		''' </summary>
 		Public Shared Function SelectObject(ByVal hDC As IntPtr, ByVal hObject As IntPtr) As IntPtr
 			Return IntPtr.Zero
+		End Function
+
+		''' <summary>
+		''' Under Mono, Font.ToHfont hands out the font's own handle, which the Font frees itself, so
+		''' there is nothing to delete here: always True.
+		''' </summary>
+		Public Shared Function DeleteObject(ByVal hObject As IntPtr) As Boolean
+			Return True
 		End Function
 
 	End Class

@@ -125,3 +125,9 @@ intptr_t SelectObject(intptr_t hDC, intptr_t hObject)
 	void *args[] = { &hDC, &hObject };
 	return as_handle(invoke("Gdi32", "SelectObject", 2, args));
 }
+
+int32_t DeleteObject(intptr_t hObject)
+{
+	void *args[] = { &hObject };
+	return as_bool(invoke("Gdi32", "DeleteObject", 1, args));
+}
