@@ -91,6 +91,24 @@ Public Class ClientServiceTests
 	End Sub
 
 	''' <summary>
+	''' A port that another program holds: the start of the service says so to the program's
+	''' start, which then offers to switch the service off.
+	''' </summary>
+	<Fact>
+	Public Sub ServiceOnAPortInUseReportsThatItCannotListen()
+		Dim lOther As New TcpListener(IPAddress.Any, 0)
+		lOther.Start()
+		Try
+			mWindow.OnWindow(Sub()
+								 mSettings.setGlobalSettings(CType(lOther.LocalEndpoint, IPEndPoint).Port, True)
+								 Assert.ThrowsAny(Of Exception)(Sub() dorsario.clientservices.BradalinClientServiceHost.startService())
+							 End Sub)
+		Finally
+			lOther.Stop()
+		End Try
+	End Sub
+
+	''' <summary>
 	''' Posts a getBradalinBasicVehicleIdentificationData request with the given request content
 	''' and returns the response's result element.
 	''' </summary>

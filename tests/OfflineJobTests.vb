@@ -161,6 +161,24 @@ Public Class OfflineJobTests
 		Assert.Equal("01-042-0013", Shown(W.textRescueCardId)(0))
 	End Sub
 
+	''' <summary>
+	''' Tab in a search list, which the window sees first (KeyPreview), opens the card of a unique
+	''' selection.
+	''' </summary>
+	<Fact>
+	Public Sub TabInASearchListOpensTheCardOfTheSelection()
+		SelectStella()
+		mProgram.OnWindow(Sub() If Not W.menuItemAutoOpenRescueCard.Checked Then W.menuItemAutoOpenRescueCard.PerformClick())
+		Try
+			Assert.True(Opens("/de-01-023-0045.pdf", Sub()
+														 W.ActiveControl = W.cbMotorAv
+														 GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(W, {New KeyEventArgs(Keys.Tab)})
+													 End Sub))
+		Finally
+			mProgram.OnWindow(Sub() W.menuItemAutoOpenRescueCard.PerformClick())
+		End Try
+	End Sub
+
 	<Fact>
 	Public Sub ButtonsOpenTheCardAndTheLegalNotice()
 		SelectStella()
@@ -204,10 +222,15 @@ Public Class OfflineJobTests
 	Public Sub PictureZoomIsStoredAndDrawsThePicturesAnew()
 		SelectStella()
 		Dim lWidth As Integer = mProgram.OnWindow(Function() W.VehicleImagesPictureBox.Image.Width)
+		Dim lPictures As FieldInfo = GetType(dorsario.BradalinMainForm).GetField("mVehicleBitmapDictionary", BindingFlags.NonPublic Or BindingFlags.Instance)
+		Dim lBefore As List(Of Bitmap) = mProgram.OnWindow(Function() CType(lPictures.GetValue(W), Dictionary(Of Bitmap, Rectangle)).Keys.ToList())
 		Choose(W.menuCbPictureZoom.ComboBox, "140")
 		Try
 			Assert.Equal(140, StoredUser().imageScaling)
 			Assert.Equal(lWidth * 2, mProgram.OnWindow(Function() W.VehicleImagesPictureBox.Image.Width), 2)
+			' The pictures read before are released with their files.
+			Assert.NotEmpty(lBefore)
+			Assert.All(lBefore, Sub(b) Assert.Throws(Of ArgumentException)(Function() b.Width))
 		Finally
 			Choose(W.menuCbPictureZoom.ComboBox, "70")
 		End Try
@@ -361,15 +384,45 @@ Public Class OfflineJobTests
 	<Fact>
 	Public Sub ScaleUpAndDownAreStoredAndResizeTheWindowFont()
 		Dim lSize As Single = mProgram.OnWindow(Function() W.Font.Size)
+		Dim lIdSize As Single = mProgram.OnWindow(Function() W.textRescueCardId.Font.Size)
 		mProgram.OnWindow(Sub() W.menuItemScaleUp.PerformClick())
 		Try
 			Assert.Equal(1, StoredUser().appScale.scaleLevel)
 			Assert.True(mProgram.OnWindow(Function() W.Font.Size) > lSize)
+			' One level scales each box's font once.
+			Assert.Equal(lIdSize * dorsario.DorsarioSettings.ScaleFactor, mProgram.OnWindow(Function() W.textRescueCardId.Font.Size), 1)
 		Finally
 			mProgram.OnWindow(Sub() W.menuItemScaleDown.PerformClick())
 		End Try
 		Assert.Equal(0, StoredUser().appScale.scaleLevel)
 		Assert.Equal(lSize, mProgram.OnWindow(Function() W.Font.Size), 1)
+	End Sub
+
+	''' <summary>
+	''' A settings file with another user's entry after the current user's, as on a shared
+	''' machine, and one without the current user's entry: the current user's values, or the
+	''' defaults, are read, also the data language order.
+	''' </summary>
+	<Fact>
+	Public Sub SettingsOfAFileAreTheCurrentUsersOwn()
+		Dim lFolder As String = Path.Combine(ProgramDir, "users")
+		Directory.CreateDirectory(lFolder)
+		Dim lOther As New dorsario.DorsarioSettings.UserConfiguration With {.user = "someoneelse", .imageScaling = 30}
+		Dim lOwn As New dorsario.DorsarioSettings.UserConfiguration With {.imageScaling = 90}
+		lOwn.dataLanguagePriority.Add("en")
+		lOwn.dataLanguagePriority.Add("de")
+		Dim lRead As Func(Of Object()) = Function() mProgram.OnWindow(Function()
+																		 Dim lSettings As New dorsario.SettingsManager(Path.Combine(lFolder, "settings.xml"))
+																		 Return {lSettings.getUserConfiguration().imageScaling, lSettings.getScaleFactor(), lSettings.getLanguageOrderFromSettings()}
+																	 End Function)
+		Try
+			WriteSettings(Sub(s) s.userSettingsList.AddRange({lOwn, lOther}), lFolder)
+			Assert.Equal(New Object() {90, 1.0, New String() {"en", "de"}}, lRead())
+			WriteSettings(Sub(s) s.userSettingsList.Add(lOther), lFolder)
+			Assert.Equal(New Object() {70, 1.0, Nothing}, lRead())
+		Finally
+			mProgram.OnWindow(Function() New dorsario.SettingsManager())
+		End Try
 	End Sub
 
 	<Fact>

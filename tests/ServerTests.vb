@@ -262,9 +262,10 @@ Public Class ServerTests
 	Public Sub LocalSearchesFindTheVehicleWithoutTheServer()
 		Dim w As dorsario.BradalinMainForm = mWindow.Window
 
-		' HSN and TSN as seven characters, in the box without the plate format; other lengths are
-		' refused with a message.
+		' HSN and TSN as seven characters, in the box without the plate format (switched off with
+		' the box empty); other lengths are refused with a message.
 		mWindow.OnWindow(Sub()
+							 w.tbVehicleLicenceNumber.Text = ""
 							 w.cbLicenseNumberAutoFormat.Checked = False
 							 w.tbVehicleLicenceNumber.Text = "06030"
 						 End Sub)
@@ -300,6 +301,8 @@ Public Class ServerTests
 						 End Sub)
 		Click(Sub() f.form_datCustomerSettings_btActivate.PerformClick())
 		Assert.Contains("Kundennummer hat ungültige Länge", AnswerMessage(uOnDisplay:=False))
+		' The error icon stands at the customer number, not at the key.
+		Assert.Equal({"Bitte eine DAT-Kundennummer mit 7 Stellen eingeben", ""}, mWindow.OnWindow(Function() {f.validateDatCustomerNumber.GetError(f.datCustomer_datCustomerNumber), f.validateActivationKey.GetError(f.activationKey)}))
 		Assert.DoesNotContain("activateApplication", mServer.Log)
 
 		' The user corrects the number and leaves the box for the button.

@@ -108,6 +108,38 @@ Public Class UpdateTests
 		Thread.CurrentThread.CurrentCulture = mCulture
 	End Sub
 
+	''' <summary>
+	''' The weekly schedule as its settings dialog stores it: Monday when no weekday is picked, and
+	''' the picked weekday also after the update type was changed in between.
+	''' </summary>
+	<Fact>
+	Public Sub WeeklyScheduleStoresItsWeekday()
+		Assert.Equal("1", ConfirmSchedule("", Sub(f) f.cbUpdateType.SelectedValue = "weekly"))
+		Assert.Equal("6", ConfirmSchedule("3", Sub(f)
+												   f.cbUpdateType.SelectedValue = "weekly"
+												   f.cbUpdateWeekday.SelectedIndex = 5
+												   f.cbUpdateType.SelectedValue = "daily"
+												   f.cbUpdateType.SelectedValue = "weekly"
+											   End Sub))
+	End Sub
+
+	''' <summary>
+	''' Opens the update settings dialog over a manual schedule with the stored weekday, lets
+	''' uChoose choose, presses OK and returns the stored weekday.
+	''' </summary>
+	Private Function ConfirmSchedule(ByVal uStoredWeekday As String, ByVal uChoose As Action(Of dorsario.FormSettingsDeltaUpdate)) As String
+		Return mFixture.OnWindow(Function()
+									 Dim lSettings As New dorsario.SettingsManager()
+									 lSettings.setUpdateType("manual")
+									 lSettings.setUpdateWeekday(uStoredWeekday)
+									 Dim lDialog As New dorsario.FormSettingsDeltaUpdate(lSettings) With {.mApplicationSettings = New dorsario.utility.ApplicationSettings()}
+									 lDialog.Show()
+									 uChoose(lDialog)
+									 lDialog.btOK.PerformClick()
+									 Return lSettings.getSettings().clientSettings.updateWeekday
+								 End Function)
+	End Function
+
 	<Fact>
 	Public Sub FullUpdateBringsTheServersWholeDataSetAndItsNewVehicle()
 		Using lServer As New StandInServer("server-full")
