@@ -357,7 +357,9 @@ Partial Public Class BradalinMainForm
             ' If the selection is not complete enough for pictures, a blank 250 x 250 image
             ' replaces any previous one.
             vehiclePicture = New Bitmap(vehiclePictureWidth, vehiclePictureHeight)
+            Dim lPreviousPicture As Image = VehicleImagesPictureBox.Image
             VehicleImagesPictureBox.Image = vehiclePicture
+            If lPreviousPicture IsNot Nothing Then lPreviousPicture.Dispose()
         End If
 
         VehicleImagePanel.AutoScroll = True

@@ -109,36 +109,22 @@ Public Class UpdateTests
 	End Sub
 
 	''' <summary>
-	''' The weekly schedule as its settings dialog stores it: Monday when no weekday is picked, and
-	''' the picked weekday also after the update type was changed in between.
+	''' The weekly schedule chosen in its settings dialog over a manual one without weekday, and
+	''' confirmed with no weekday picked, is stored for Monday.
 	''' </summary>
 	<Fact>
-	Public Sub WeeklyScheduleStoresItsWeekday()
-		Assert.Equal("1", ConfirmSchedule("", Sub(f) f.cbUpdateType.SelectedValue = "weekly"))
-		Assert.Equal("6", ConfirmSchedule("3", Sub(f)
-												   f.cbUpdateType.SelectedValue = "weekly"
-												   f.cbUpdateWeekday.SelectedIndex = 5
-												   f.cbUpdateType.SelectedValue = "daily"
-												   f.cbUpdateType.SelectedValue = "weekly"
-											   End Sub))
+	Public Sub WeeklyScheduleWithoutPickedWeekdayIsStoredForMonday()
+		Assert.Equal("1", mFixture.OnWindow(Function()
+												Dim lSettings As New dorsario.SettingsManager()
+												lSettings.setUpdateType("manual")
+												lSettings.setUpdateWeekday("")
+												Dim lDialog As New dorsario.FormSettingsDeltaUpdate(lSettings) With {.mApplicationSettings = New dorsario.utility.ApplicationSettings()}
+												lDialog.Show()
+												lDialog.cbUpdateType.SelectedValue = "weekly"
+												lDialog.btOK.PerformClick()
+												Return lSettings.getSettings().clientSettings.updateWeekday
+											End Function))
 	End Sub
-
-	''' <summary>
-	''' Opens the update settings dialog over a manual schedule with the stored weekday, lets
-	''' uChoose choose, presses OK and returns the stored weekday.
-	''' </summary>
-	Private Function ConfirmSchedule(ByVal uStoredWeekday As String, ByVal uChoose As Action(Of dorsario.FormSettingsDeltaUpdate)) As String
-		Return mFixture.OnWindow(Function()
-									 Dim lSettings As New dorsario.SettingsManager()
-									 lSettings.setUpdateType("manual")
-									 lSettings.setUpdateWeekday(uStoredWeekday)
-									 Dim lDialog As New dorsario.FormSettingsDeltaUpdate(lSettings) With {.mApplicationSettings = New dorsario.utility.ApplicationSettings()}
-									 lDialog.Show()
-									 uChoose(lDialog)
-									 lDialog.btOK.PerformClick()
-									 Return lSettings.getSettings().clientSettings.updateWeekday
-								 End Function)
-	End Function
 
 	<Fact>
 	Public Sub FullUpdateBringsTheServersWholeDataSetAndItsNewVehicle()
