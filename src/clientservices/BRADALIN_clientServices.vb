@@ -418,10 +418,14 @@ Class BradalinClientServiceHost
         ' ShellExecute, as the runas verb needs it; the window stays hidden through WindowStyle
         startInfo.UseShellExecute = True
 
-        ' Ausführen des netsh Befehls; the host opens only once the reservation is made
-        Using netshProcess As Process = Process.Start(startInfo)
-            netshProcess.WaitForExit()
-        End Using
+        ' Ausführen des netsh Befehls; the host opens only once the reservation is made. When the
+        ' user declines the elevation, the host is opened with the reservation there is.
+        Try
+            Using netshProcess As Process = Process.Start(startInfo)
+                netshProcess.WaitForExit()
+            End Using
+        Catch ex As System.ComponentModel.Win32Exception When ex.NativeErrorCode = 1223
+        End Try
 
         ' The host is kept in a shared field, so one host per process. Any previous host is closed
         ' before it is replaced.
