@@ -58,8 +58,8 @@ Partial Public Class BradalinMainForm
         Me.Select()
 
         Try
-            ' Paired with RemoveMessageFilter at the end. The outer Try swallows every exception,
-            ' so the removal is reached on all paths through this block.
+            ' Paired with RemoveMessageFilter at the end. The outer Try catches every exception and
+            ' shows it, so the removal is reached on all paths through this block.
             AddMessageFilter()
             ' Plates starting with "__" skip the web service and run the local HSN/TSN test lookup
             ' instead.
