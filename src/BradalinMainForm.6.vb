@@ -250,6 +250,7 @@ Partial Public Class BradalinMainForm
         Dim lastFm_ro_lfnr As String
         Dim srcRectangle As Rectangle
 
+        Dim lPreviousPicture As Image = VehicleImagesPictureBox.Image
         If Me.SuchbaumAuswahlIsCompleteForVehiclePictures() Then
 
             ' When uLoadFiles is False, no files are read, and the bitmaps and rectangles from the
@@ -347,20 +348,17 @@ Partial Public Class BradalinMainForm
                 vehiclePictureGraphics.DrawImage(vehicleImage, mVehicleBitmapDictionary.Item(vehicleImage))
             Next
             vehiclePictureGraphics.Dispose()
-            ' The picture drawn before is released once the box shows the new one.
-            Dim lPreviousPicture As Image = VehicleImagesPictureBox.Image
             VehicleImagesPictureBox.Image = vehiclePicture
-            If lPreviousPicture IsNot Nothing Then lPreviousPicture.Dispose()
             vehiclePictureSize = New Size(vehiclePictureWidth, vehiclePictureHeight)
             VehicleImagesPictureBox.Size = vehiclePictureSize
         Else
             ' If the selection is not complete enough for pictures, a blank 250 x 250 image
             ' replaces any previous one.
             vehiclePicture = New Bitmap(vehiclePictureWidth, vehiclePictureHeight)
-            Dim lPreviousPicture As Image = VehicleImagesPictureBox.Image
             VehicleImagesPictureBox.Image = vehiclePicture
-            If lPreviousPicture IsNot Nothing Then lPreviousPicture.Dispose()
         End If
+        ' The picture drawn before is released once the box shows the new one.
+        If lPreviousPicture IsNot Nothing Then lPreviousPicture.Dispose()
 
         VehicleImagePanel.AutoScroll = True
 

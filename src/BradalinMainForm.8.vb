@@ -176,7 +176,6 @@ Partial Public Class BradalinMainForm
     ''' selection, or with a unique result that disables the lists and opens the rescue sheet.
     ''' </summary>
     Private Sub setVehicleDataFromDatabase(ByVal uHsn As String, ByVal uTsn As String, ByVal uEnableFuelWarning As Integer, ByVal uFuelName As String, ByVal uVin As String)
-        Dim currentHerstName As String = ""
         Dim hstSet As New HashSet(Of Integer)
         Dim sqlString As String
         Dim dt As DataTable

@@ -146,14 +146,11 @@ Public Class SettingsManager
             ' Das Objekt aus der Datei deserialisieren
             mSettings = mySerializer.Deserialize(myFileStream)
 
-            ' Den Strom (und damit die Datei) schließen
-
-            myFileStream.Close()
-
         Catch ex As Exception
             Throw New exceptions.InvalidConfigurationException(ResourceHelper.formatMessage(My.Resources.BradalinResource.InvalidConfigurationException_malformed_configuration_file, mFilename))
         Finally
-            ' Also closed when the file cannot be read, so a later Save can write it.
+            ' Den Strom (und damit die Datei) schließen, also when the file cannot be read, so a
+            ' later Save can write it.
             If myFileStream IsNot Nothing Then myFileStream.Close()
         End Try
 
@@ -1054,8 +1051,7 @@ Public Class SettingsManager
     ''' they are.
     ''' </summary>
     Public Function getLanguageOrderFromSettings()
-        Dim lSettingsManager As SettingsManager = Me
-        Dim lLanguagePriority As Array = lSettingsManager.getUserConfiguration().dataLanguagePriority.lang
+        Dim lLanguagePriority As Array = getUserConfiguration().dataLanguagePriority.lang
         Return lLanguagePriority
     End Function
 #Region "Patches"
