@@ -140,16 +140,16 @@ Partial Public Class BradalinMainForm
             Dim itemList As New ArrayList
             Dim avTextSet As Boolean = False
             For Each row In dataTableMotor.Rows
-                ' The code-0 row takes the text from getText only when other rows exist. A lone
-                ' code-0 row keeps its database text, and an empty getText leaves the row
+                ' The code-0 row takes the text from getAllOthersAvText only when other rows exist. A lone
+                ' code-0 row keeps its database text, and an empty getAllOthersAvText leaves the row
                 ' unchanged.
                 If dataTableMotor.Rows.Count > 1 And row(0) = 0 Then
-                    If String.IsNullOrEmpty(mClientDatabase.getText()) Then
+                    If String.IsNullOrEmpty(mClientDatabase.getAllOthersAvText()) Then
                         itemList.Add((New Entities.Ausstattung(row(0), row(1))))
                     Else
                         avTextSet = True
-                        row(1) = mClientDatabase.getText()
-                        avText = mClientDatabase.getText()
+                        row(1) = mClientDatabase.getAllOthersAvText()
+                        avText = mClientDatabase.getAllOthersAvText()
                         avCode = row(0)
                         itemList.Add((New Entities.Ausstattung(row(0), row(1))))
                     End If
@@ -224,12 +224,12 @@ Partial Public Class BradalinMainForm
             Dim avTextSet As Boolean = False
             For Each row In dataTableKarosserie.Rows
                 If dataTableKarosserie.Rows.Count > 1 And row(0) = 0 Then
-                    If String.IsNullOrEmpty(mClientDatabase.getText()) Then
+                    If String.IsNullOrEmpty(mClientDatabase.getAllOthersAvText()) Then
                         itemList.Add((New Entities.Ausstattung(row(0), row(1))))
                     Else
                         avTextSet = True
-                        row(1) = mClientDatabase.getText()
-                        avText = mClientDatabase.getText()
+                        row(1) = mClientDatabase.getAllOthersAvText()
+                        avText = mClientDatabase.getAllOthersAvText()
                         avCode = row(0)
                         itemList.Add((New Entities.Ausstattung(row(0), row(1))))
                     End If

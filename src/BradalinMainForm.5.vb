@@ -81,12 +81,12 @@ Partial Public Class BradalinMainForm
                 ' A code-0 row is relabelled only when the list offers more than one choice. A
                 ' lone code-0 row keeps its database text and is then auto-selected below.
                 If resultDt.Rows.Count > 1 And resultRow(0) = 0 Then
-                    If String.IsNullOrEmpty(mClientDatabase.getText()) Then
+                    If String.IsNullOrEmpty(mClientDatabase.getAllOthersAvText()) Then
                         resultListOfAu.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
                     Else
                         lAbEreignisAuInserted = True
-                        resultRow(1) = mClientDatabase.getText()
-                        lAbEreignisAuSubstituted = mClientDatabase.getText()
+                        resultRow(1) = mClientDatabase.getAllOthersAvText()
+                        lAbEreignisAuSubstituted = mClientDatabase.getAllOthersAvText()
                         lAbEreignisAuNumberZero = resultRow(0)
                         resultListOfAu.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
                     End If
@@ -98,7 +98,7 @@ Partial Public Class BradalinMainForm
             If lAbEreignisAuInserted = True Then
                 ' RemoveAt(0) drops whatever is first, not the code-0 item by search. It only
                 ' moves the code-0 entry to the end if the query returned that row first. Example:
-                ' rows (0,x), (5,A), (7,B) with getText "T" give the list A, B, T with code 0.
+                ' rows (0,x), (5,A), (7,B) with getAllOthersAvText "T" give the list A, B, T with code 0.
                 resultListOfAu.RemoveAt(0)
                 resultListOfAu.Insert(resultListOfAu.Count, New Entities.Ausstattung(lAbEreignisAuNumberZero, lAbEreignisAuSubstituted))
             End If
@@ -192,12 +192,12 @@ Partial Public Class BradalinMainForm
 
             For Each resultRow In resultDt.Rows
                 If resultDt.Rows.Count > 1 And resultRow(0) = 0 Then
-                    If String.IsNullOrEmpty(mClientDatabase.getText()) Then
+                    If String.IsNullOrEmpty(mClientDatabase.getAllOthersAvText()) Then
                         resultListOfAu.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
                     Else
                         lAbEreignisAuInserted = True
-                        resultRow(1) = mClientDatabase.getText()
-                        lAbEreignisAuSubstituted = mClientDatabase.getText()
+                        resultRow(1) = mClientDatabase.getAllOthersAvText()
+                        lAbEreignisAuSubstituted = mClientDatabase.getAllOthersAvText()
                         lAbEreignisAuNumberZero = resultRow(0)
                         resultListOfAu.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
                     End If

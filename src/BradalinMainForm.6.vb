@@ -1,6 +1,5 @@
 Imports dorsario.exceptions
 Imports dorsario.database
-Imports dorsario.database.DatabaseObjects
 Imports dorsario.Entities
 Imports dorsario.DorsarioSettings
 Imports dorsario.utility

@@ -1,10 +1,8 @@
-Imports dorsario.security
 Imports System.Net
 Imports System.Net.Security
 Imports System.ServiceModel
 Imports System.Security.Cryptography.X509Certificates
 Imports dorsario.exceptions
-Imports dorsario.exceptions.Util
 Imports System.IO
 Imports System.Data.SqlClient
 Imports System.IO.SearchOption
@@ -219,7 +217,7 @@ Partial Public Class BradalinMainForm
 		Next
 
 		' Initialisiere Automatischen Update timer und lese dazu die konfigurationen.
-		utility.TimerSettings.timerSettings(mSettingsManager, mApplicationSettings, mDorsarioMainForm)
+		utility.TimerSettings.initialize(mSettingsManager, mApplicationSettings, mDorsarioMainForm)
 
 		' The database path is the data directory joined with the file name.
 		mClientDatabase = mSettingsManager.DatabaseSetting(System.IO.Path.Combine(mDataDirectory, mDatabaseFilename), mClientDatabase, dataReloadRequired)

@@ -231,7 +231,7 @@ Partial Public Class BradalinMainForm
                 AddHandler cbHersteller.SelectedIndexChanged, AddressOf SuchbaumIndexChanged
 
                 'ZUO-Daten prüfen
-                dt = mClientDatabase.getMissingHstFromtHstForHsnTsn(New HsnTsn(uHsn, uTsn))
+                dt = mClientDatabase.getMissingHstFromHstForHsnTsn(New HsnTsn(uHsn, uTsn))
                 ' Collected manufacturer codes are only used when the result is unique, to show
                 ' MissingHstException.
                 If dt.Rows.Count > 0 Then

@@ -4,7 +4,6 @@ Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.ServiceModel
 Imports System.Text.RegularExpressions
 Imports dorsario.Entities
-Imports dorsario.KBARetrieval
 Imports dorsario.utility
 Imports dorsario.exceptions
 Imports System.IO.IsolatedStorage
@@ -136,7 +135,7 @@ Partial Public Class BradalinMainForm
     ''' Ermitteln der zulässigen Hersteller für vorhandene BRADALIN-Daten.
     ''' </summary>
     Private Function getHstListFromHsnTsn(uHsnTsn As HsnTsn) As HashSet(Of Integer)
-        Return mClientDatabase.getDistinctHstFromtHstForHsnTsn(uHsnTsn)
+        Return mClientDatabase.getDistinctHstFromHstForHsnTsn(uHsnTsn)
     End Function
 
     ''' <summary>
@@ -572,7 +571,7 @@ Partial Public Class BradalinMainForm
     End Sub
 
     Private Sub btnScaleUp_Click(sender As Object, e As System.EventArgs) Handles menuItemScaleUp.Click
-        mSettingsManager.changeScaleLevel(1)
+        mSettingsManager.changeScaleLevel(DorsarioSettings.ScaleChangeType.INCREASE)
         ' Each step scales by 1.05 and a step down by its inverse, so one step up and one down
         ' return to the starting size. Ten steps up give about 1.63.
         scaleAppWindows(1.05)
@@ -580,7 +579,7 @@ Partial Public Class BradalinMainForm
     End Sub
 
     Private Sub btnScalDown_Click(sender As Object, e As System.EventArgs) Handles menuItemScaleDown.Click
-        mSettingsManager.changeScaleLevel(-1)
+        mSettingsManager.changeScaleLevel(DorsarioSettings.ScaleChangeType.DECREASE)
         saveUserConfiguration(mSettingsManager.getUserConfiguration())
         scaleAppWindows(1 / 1.05)
     End Sub

@@ -3,7 +3,6 @@ Imports System.Threading
 Imports System.Runtime.InteropServices
 Imports System.Data.SQLite
 
-Imports dorsario.ApplicationState
 Imports dorsario.Entities
 Imports dorsario.Utility
 Imports dorsario.clientservices

@@ -15,7 +15,7 @@ Friend Module Database
 
 
         Public Shared Function getHstListFromHsnTsn(ByVal uDatabase As ClientDatabase, ByVal uHsnTsn As HsnTsn) As HashSet(Of Integer)
-            Return uDatabase.getDistinctHstFromtHstForHsnTsn(uHsnTsn)
+            Return uDatabase.getDistinctHstFromHstForHsnTsn(uHsnTsn)
         End Function
 
     End Class
@@ -128,7 +128,7 @@ Friend Module Database
 
         ''' <summary>
         ''' Writes position + 1 into langOrder for each listed code, so {"de","en"} gives de=1
-        ''' and en=2. getText picks the lowest langOrder. Codes not in the list keep their
+        ''' and en=2. getAllOthersAvText picks the lowest langOrder. Codes not in the list keep their
         ''' previous value, unknown codes update no row, and a code listed twice ends with its
         ''' later position. Nothing or an empty list leaves the table untouched.
         ''' </summary>
@@ -241,20 +241,20 @@ Friend Module Database
         Public Shared Sub dbWrite(ByVal sql As String, ByVal databaseFilename As String)
             Util.writeToLog(Util.logMessageAction.ENTER, "SQL-Statement=" & vbNewLine & "    " & sql)
 
-            Dim vClientDbMemoryCommand As SQLiteCommand
-            Dim vClientDbMemoryConnection As New SQLiteConnection()
+            Dim vClientDbFileCommand As SQLiteCommand
+            Dim vClientDbFileConnection As New SQLiteConnection()
             Try
-                vClientDbMemoryConnection.ConnectionString = "Data Source=" & databaseFilename & ";UseUTF8Encoding=True;Synchronous=Normal;Journal Mode=Off;Version=3;New=False"
-                Util.writeToLog(Util.logMessageAction.LOG, "SQL-ConnectionString=" & vbNewLine & "    " & vClientDbMemoryConnection.ConnectionString)
-                vClientDbMemoryConnection.Open()
-                vClientDbMemoryCommand = vClientDbMemoryConnection.CreateCommand
-                vClientDbMemoryCommand.CommandText = sql
-                vClientDbMemoryCommand.ExecuteNonQuery()
+                vClientDbFileConnection.ConnectionString = "Data Source=" & databaseFilename & ";UseUTF8Encoding=True;Synchronous=Normal;Journal Mode=Off;Version=3;New=False"
+                Util.writeToLog(Util.logMessageAction.LOG, "SQL-ConnectionString=" & vbNewLine & "    " & vClientDbFileConnection.ConnectionString)
+                vClientDbFileConnection.Open()
+                vClientDbFileCommand = vClientDbFileConnection.CreateCommand
+                vClientDbFileCommand.CommandText = sql
+                vClientDbFileCommand.ExecuteNonQuery()
             Catch ex As Exception
                 Util.writeToLog(Util.logMessageAction.EXCEPTION, vbNewLine & ex.StackTrace)
             Finally
-                If vClientDbMemoryCommand IsNot Nothing Then vClientDbMemoryCommand.Dispose()
-                vClientDbMemoryConnection.Close()
+                If vClientDbFileCommand IsNot Nothing Then vClientDbFileCommand.Dispose()
+                vClientDbFileConnection.Close()
             End Try
         End Sub
 
@@ -281,7 +281,7 @@ Friend Module Database
         ''' <summary>
         ''' Returns the hstCodes linked to the hsn/tsn that have no zuordnung row at all.
         ''' </summary>
-        Friend Function getMissingHstFromtHstForHsnTsn(ByVal uHsnTsn As HsnTsn) As DataTable
+        Friend Function getMissingHstFromHstForHsnTsn(ByVal uHsnTsn As HsnTsn) As DataTable
             Return dbReadDataTable("select distinct utvHsnTsn.hstCode" & _
                                    " from utvHsnTsn " & _
                                    " WHERE utvHsnTsn.hsn=@hsn  " & _
@@ -293,7 +293,7 @@ Friend Module Database
         ''' <summary>
         ''' Returns an empty set when nothing matches.
         ''' </summary>
-        Friend Function getDistinctHstFromtHstForHsnTsn(ByVal uHsnTsn As HsnTsn) As HashSet(Of Integer)
+        Friend Function getDistinctHstFromHstForHsnTsn(ByVal uHsnTsn As HsnTsn) As HashSet(Of Integer)
             Dim vDataTable As DataTable
             Dim vHstRow As DataRow
             Dim vResultList As New HashSet(Of Integer)
@@ -310,7 +310,7 @@ Friend Module Database
         ''' Returns the text for code -1 in benennungsklasseAv, in the language ranked first by
         ''' changeLanguageOrder. Returns an empty string when no such text exists.
         ''' </summary>
-        Friend Function getText() As String
+        Friend Function getAllOthersAvText() As String
             Dim vDataTable As DataTable
             Dim ltext As String = ""
             Dim vTextRow As Object
@@ -542,20 +542,20 @@ Friend Module Database
         ''' inside the avVectors. It prefers the rows with the most matching codes and turns the
         ''' resulting rows into rescue-sheet entries, with names chosen in the order of Lang.
         ''' </summary>
-        Public Function GetRescueSheetVehicleList(ByVal hsn As String, ByVal tsn As String, ByVal mAvVectorFilterList1 As List(Of String), ByVal motorAvCodeFilterList1 As List(Of Integer), ByVal karosserieCodeFilterList1 As List(Of Integer), ByVal av1CodeFilterList1 As List(Of Integer), ByVal av2CodeFilterList1 As List(Of Integer), ByVal VINReq As Boolean, ByVal AvCodes As Array, ByVal utVal As String, ByVal Lang As Array) As List(Of vehicleAndRescueSheetDataType)
+        Public Function GetRescueSheetVehicleList(ByVal hsn As String, ByVal tsn As String, ByVal uAvVectorList As List(Of String), ByVal uMotorAvCodeList As List(Of Integer), ByVal uKarosserieAvCodeList As List(Of Integer), ByVal uAv1CodeList As List(Of Integer), ByVal uAv2CodeList As List(Of Integer), ByVal VINReq As Boolean, ByVal AvCodes As Array, ByVal utVal As String, ByVal Lang As Array) As List(Of vehicleAndRescueSheetDataType)
             Dim VehicleRescueInfoList As New List(Of vehicleAndRescueSheetDataType)
             Dim motorAvCodelst As New List(Of Integer)
             Dim karosserieAvCodelst As New List(Of Integer)
             Dim av1Codelst As New List(Of Integer)
             Dim av2Codelst As New List(Of Integer)
-            Dim avCodesAVsTyplst As New List(Of Integer)
+            Dim candidateRowIdxLst As New List(Of Integer)
             Dim matchCntLst As New List(Of Integer)
             Dim remIdx As New List(Of Integer)
             Dim avVectlst As New List(Of Integer)
             Dim avVectMatch As Boolean = False
             Dim MtchCnt As Integer = 0
 
-            For Each item As String In mAvVectorFilterList1
+            For Each item As String In uAvVectorList
                 Dim StartIndex As Integer = 0
                 Dim Length As Integer = 5
                 Dim AvVectTmp As String
@@ -585,66 +585,66 @@ Friend Module Database
             ' motorCntr indexes four parallel lists. Position i of the motor, karosserie, av1
             ' and av2 lists belongs to the same zuordnung row, so all four must have the same
             ' length. av1 and av2 are read only when VINReq is True.
-            For motorCntr As Integer = 0 To motorAvCodeFilterList1.Count - 1
+            For motorCntr As Integer = 0 To uMotorAvCodeList.Count - 1
                 ' A code of 0 in a row never clears avVectMatch, so a 0 code places no
                 ' condition on the vector codes. A nonzero code that differs from the current
                 ' vector code clears the flag unless that category already matched. Any later
                 ' match sets the flag again.
                 avVectMatch = True
                 Dim KarosserieMtch As Boolean = False
-                Dim VManwhMtch As Boolean = False
+                Dim Av1Mtch As Boolean = False
                 Dim MotorAvMtch As Boolean = False
-                Dim VMech As Boolean = False
+                Dim Av2Mtch As Boolean = False
                 MtchCnt = 0
                 For avVectCntr As Integer = 0 To avVectlst.Count - 1
 
-                    If motorAvCodeFilterList1(motorCntr) = avVectlst(avVectCntr) Then
+                    If uMotorAvCodeList(motorCntr) = avVectlst(avVectCntr) Then
                         MotorAvMtch = True
                         avVectMatch = True
                         ' MtchCnt counts, per row, how many vector codes equal one of the
                         ' row's codes. It later decides which rows are preferred.
                         MtchCnt = MtchCnt + 1
-                    ElseIf Not motorAvCodeFilterList1(motorCntr) = 0 And Not motorAvCodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not MotorAvMtch Then
+                    ElseIf Not uMotorAvCodeList(motorCntr) = 0 And Not uMotorAvCodeList(motorCntr) = avVectlst(avVectCntr) And Not MotorAvMtch Then
                         avVectMatch = False
                     End If
-                    If karosserieCodeFilterList1(motorCntr) = avVectlst(avVectCntr) Then
+                    If uKarosserieAvCodeList(motorCntr) = avVectlst(avVectCntr) Then
                         KarosserieMtch = True
                         avVectMatch = True
                         MtchCnt = MtchCnt + 1
-                        If Not motorAvCodeFilterList1(motorCntr) = 0 And Not motorAvCodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not MotorAvMtch Then
+                        If Not uMotorAvCodeList(motorCntr) = 0 And Not uMotorAvCodeList(motorCntr) = avVectlst(avVectCntr) And Not MotorAvMtch Then
                             avVectMatch = False
                         End If
-                    ElseIf Not karosserieCodeFilterList1(motorCntr) = 0 And Not karosserieCodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not KarosserieMtch Then
+                    ElseIf Not uKarosserieAvCodeList(motorCntr) = 0 And Not uKarosserieAvCodeList(motorCntr) = avVectlst(avVectCntr) And Not KarosserieMtch Then
                         avVectMatch = False
                     End If
 
                     If VINReq Then
-                        If av1CodeFilterList1(motorCntr) = avVectlst(avVectCntr) Then
-                            VManwhMtch = True
+                        If uAv1CodeList(motorCntr) = avVectlst(avVectCntr) Then
+                            Av1Mtch = True
                             avVectMatch = True
                             MtchCnt = MtchCnt + 1
-                            If (Not motorAvCodeFilterList1(motorCntr) = 0 And Not motorAvCodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not MotorAvMtch) Or (Not karosserieCodeFilterList1(motorCntr) = 0 And Not karosserieCodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not KarosserieMtch) Then
+                            If (Not uMotorAvCodeList(motorCntr) = 0 And Not uMotorAvCodeList(motorCntr) = avVectlst(avVectCntr) And Not MotorAvMtch) Or (Not uKarosserieAvCodeList(motorCntr) = 0 And Not uKarosserieAvCodeList(motorCntr) = avVectlst(avVectCntr) And Not KarosserieMtch) Then
                                 avVectMatch = False
                             End If
-                        ElseIf Not av1CodeFilterList1(motorCntr) = 0 And Not av1CodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not VManwhMtch And motorAvCodeFilterList1(motorCntr) = 0 And KarosserieMtch Then
+                        ElseIf Not uAv1CodeList(motorCntr) = 0 And Not uAv1CodeList(motorCntr) = avVectlst(avVectCntr) And Not Av1Mtch And uMotorAvCodeList(motorCntr) = 0 And KarosserieMtch Then
                             avVectMatch = False
-                        ElseIf Not av1CodeFilterList1(motorCntr) = 0 And Not av1CodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not VManwhMtch And motorAvCodeFilterList1(motorCntr) = 0 And karosserieCodeFilterList1(motorCntr) = 0 And (Not utVal.Trim() = String.Empty And utVal = 0) Then
+                        ElseIf Not uAv1CodeList(motorCntr) = 0 And Not uAv1CodeList(motorCntr) = avVectlst(avVectCntr) And Not Av1Mtch And uMotorAvCodeList(motorCntr) = 0 And uKarosserieAvCodeList(motorCntr) = 0 And (Not utVal.Trim() = String.Empty And utVal = 0) Then
                             avVectMatch = False
-                        ElseIf Not av1CodeFilterList1(motorCntr) = 0 And Not av1CodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not VManwhMtch And motorAvCodeFilterList1(motorCntr) = 0 And karosserieCodeFilterList1(motorCntr) = 0 And (Not utVal.Trim() = String.Empty And Not utVal = 0) Then
+                        ElseIf Not uAv1CodeList(motorCntr) = 0 And Not uAv1CodeList(motorCntr) = avVectlst(avVectCntr) And Not Av1Mtch And uMotorAvCodeList(motorCntr) = 0 And uKarosserieAvCodeList(motorCntr) = 0 And (Not utVal.Trim() = String.Empty And Not utVal = 0) Then
                             MtchCnt = MtchCnt + 1
                         End If
-                        If av2CodeFilterList1(motorCntr) = avVectlst(avVectCntr) Then
-                            VMech = True
+                        If uAv2CodeList(motorCntr) = avVectlst(avVectCntr) Then
+                            Av2Mtch = True
                             avVectMatch = True
                             MtchCnt = MtchCnt + 1
-                            If (Not motorAvCodeFilterList1(motorCntr) = 0 And Not motorAvCodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not MotorAvMtch) Or (Not karosserieCodeFilterList1(motorCntr) = 0 And Not karosserieCodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not KarosserieMtch) Or (Not av1CodeFilterList1(motorCntr) = 0 And Not av1CodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not VManwhMtch) Then
+                            If (Not uMotorAvCodeList(motorCntr) = 0 And Not uMotorAvCodeList(motorCntr) = avVectlst(avVectCntr) And Not MotorAvMtch) Or (Not uKarosserieAvCodeList(motorCntr) = 0 And Not uKarosserieAvCodeList(motorCntr) = avVectlst(avVectCntr) And Not KarosserieMtch) Or (Not uAv1CodeList(motorCntr) = 0 And Not uAv1CodeList(motorCntr) = avVectlst(avVectCntr) And Not Av1Mtch) Then
                                 avVectMatch = False
                             End If
-                        ElseIf Not av2CodeFilterList1(motorCntr) = 0 And Not av2CodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not VMech And motorAvCodeFilterList1(motorCntr) = 0 And KarosserieMtch And VManwhMtch Then
+                        ElseIf Not uAv2CodeList(motorCntr) = 0 And Not uAv2CodeList(motorCntr) = avVectlst(avVectCntr) And Not Av2Mtch And uMotorAvCodeList(motorCntr) = 0 And KarosserieMtch And Av1Mtch Then
                             avVectMatch = False
-                        ElseIf Not av2CodeFilterList1(motorCntr) = 0 And Not av2CodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not VMech And motorAvCodeFilterList1(motorCntr) = 0 And karosserieCodeFilterList1(motorCntr) = 0 And VManwhMtch And (Not utVal.Trim() = String.Empty And utVal = 0) Then
+                        ElseIf Not uAv2CodeList(motorCntr) = 0 And Not uAv2CodeList(motorCntr) = avVectlst(avVectCntr) And Not Av2Mtch And uMotorAvCodeList(motorCntr) = 0 And uKarosserieAvCodeList(motorCntr) = 0 And Av1Mtch And (Not utVal.Trim() = String.Empty And utVal = 0) Then
                             avVectMatch = False
-                        ElseIf Not av2CodeFilterList1(motorCntr) = 0 And Not av2CodeFilterList1(motorCntr) = avVectlst(avVectCntr) And Not VMech And motorAvCodeFilterList1(motorCntr) = 0 And karosserieCodeFilterList1(motorCntr) = 0 And VManwhMtch = 0 And (Not utVal.Trim() = String.Empty And Not utVal = 0) Then
+                        ElseIf Not uAv2CodeList(motorCntr) = 0 And Not uAv2CodeList(motorCntr) = avVectlst(avVectCntr) And Not Av2Mtch And uMotorAvCodeList(motorCntr) = 0 And uKarosserieAvCodeList(motorCntr) = 0 And Av1Mtch = 0 And (Not utVal.Trim() = String.Empty And Not utVal = 0) Then
                             MtchCnt = MtchCnt + 1
                         End If
                     End If
@@ -661,15 +661,15 @@ Friend Module Database
                 ' rows that failed the vector check.
                 If VINReq Then
                     If MtchCnt > 0 And avVectMatch Then
-                        If Not avCodesAVsTyplst.Contains(motorCntr) Then
-                            avCodesAVsTyplst.Add(motorCntr)
+                        If Not candidateRowIdxLst.Contains(motorCntr) Then
+                            candidateRowIdxLst.Add(motorCntr)
                             matchCntLst.Add(MtchCnt)
                         End If
                     End If
                 Else
                     If MtchCnt > 0 Then
-                        If Not avCodesAVsTyplst.Contains(motorCntr) Then
-                            avCodesAVsTyplst.Add(motorCntr)
+                        If Not candidateRowIdxLst.Contains(motorCntr) Then
+                            candidateRowIdxLst.Add(motorCntr)
                             matchCntLst.Add(MtchCnt)
                         End If
                     End If
@@ -682,13 +682,13 @@ Friend Module Database
                 If remIdx.Count > 0 Then
                     For Each remOmit As Integer In remIdx
                         ' matchCntLst must lose its entry first, because its position is
-                        ' looked up in avCodesAVsTyplst, which no longer holds remOmit after
+                        ' looked up in candidateRowIdxLst, which no longer holds remOmit after
                         ' the next line. Removing from both at the same position keeps the two
                         ' lists aligned. A row that never became a candidate (no match) is
                         ' in neither list.
-                        If avCodesAVsTyplst.Contains(remOmit) Then
-                            matchCntLst.RemoveAt(avCodesAVsTyplst.IndexOf(remOmit))
-                            avCodesAVsTyplst.Remove(remOmit)
+                        If candidateRowIdxLst.Contains(remOmit) Then
+                            matchCntLst.RemoveAt(candidateRowIdxLst.IndexOf(remOmit))
+                            candidateRowIdxLst.Remove(remOmit)
                         End If
                     Next
                 End If
@@ -699,23 +699,23 @@ Friend Module Database
 
             Dim finalDt As DataTable
 
-            If avCodesAVsTyplst.Count <= 0 Then
+            If candidateRowIdxLst.Count <= 0 Then
                 If remIdx.Count > 0 Then
                     ' remIdx was filled in ascending order, so removing from the highest index
                     ' down keeps the lower indices valid. These lists belong to the caller, so
                     ' the entries are removed there too.
                     remIdx.Reverse()
                     For Each remOmit As Integer In remIdx
-                        motorAvCodeFilterList1.RemoveAt(remOmit)
-                        karosserieCodeFilterList1.RemoveAt(remOmit)
-                        av1CodeFilterList1.RemoveAt(remOmit)
-                        av2CodeFilterList1.RemoveAt(remOmit)
+                        uMotorAvCodeList.RemoveAt(remOmit)
+                        uKarosserieAvCodeList.RemoveAt(remOmit)
+                        uAv1CodeList.RemoveAt(remOmit)
+                        uAv2CodeList.RemoveAt(remOmit)
                     Next
                 End If
 
                 ' With no candidate left, every row not rejected by the vector check is
                 ' queried.
-                finalDt = getFinalList(hsn, tsn, motorAvCodeFilterList1, karosserieCodeFilterList1, av1CodeFilterList1, av2CodeFilterList1, VINReq, AvCodes)
+                finalDt = getFinalList(hsn, tsn, uMotorAvCodeList, uKarosserieAvCodeList, uAv1CodeList, uAv2CodeList, VINReq, AvCodes)
             Else
                 Dim MaxCntr As Integer = 0
                 Dim IsMaxGrtr As Boolean = False
@@ -735,24 +735,24 @@ Friend Module Database
 
                     Dim CntVar As Integer = 0
 
-                    ' CntVar walks matchCntLst in step with avCodesAVsTyplst, which maps each
+                    ' CntVar walks matchCntLst in step with candidateRowIdxLst, which maps each
                     ' count back to its row index.
                     For Each cnt As Integer In matchCntLst
                         If MaxCntr = cnt Then
-                            motorAvCodelst.Add(motorAvCodeFilterList1(avCodesAVsTyplst(CntVar)))
-                            karosserieAvCodelst.Add(karosserieCodeFilterList1(avCodesAVsTyplst(CntVar)))
-                            av1Codelst.Add(av1CodeFilterList1(avCodesAVsTyplst(CntVar)))
-                            av2Codelst.Add(av2CodeFilterList1(avCodesAVsTyplst(CntVar)))
+                            motorAvCodelst.Add(uMotorAvCodeList(candidateRowIdxLst(CntVar)))
+                            karosserieAvCodelst.Add(uKarosserieAvCodeList(candidateRowIdxLst(CntVar)))
+                            av1Codelst.Add(uAv1CodeList(candidateRowIdxLst(CntVar)))
+                            av2Codelst.Add(uAv2CodeList(candidateRowIdxLst(CntVar)))
                         End If
                         CntVar = CntVar + 1
                     Next
 
                 Else
-                    For x As Integer = 0 To avCodesAVsTyplst.Count - 1
-                        motorAvCodelst.Add(motorAvCodeFilterList1(avCodesAVsTyplst(x)))
-                        karosserieAvCodelst.Add(karosserieCodeFilterList1(avCodesAVsTyplst(x)))
-                        av1Codelst.Add(av1CodeFilterList1(avCodesAVsTyplst(x)))
-                        av2Codelst.Add(av2CodeFilterList1(avCodesAVsTyplst(x)))
+                    For x As Integer = 0 To candidateRowIdxLst.Count - 1
+                        motorAvCodelst.Add(uMotorAvCodeList(candidateRowIdxLst(x)))
+                        karosserieAvCodelst.Add(uKarosserieAvCodeList(candidateRowIdxLst(x)))
+                        av1Codelst.Add(uAv1CodeList(candidateRowIdxLst(x)))
+                        av2Codelst.Add(uAv2CodeList(candidateRowIdxLst(x)))
                     Next
                 End If
                 finalDt = getFinalList(hsn, tsn, motorAvCodelst, karosserieAvCodelst, av1Codelst, av2Codelst, VINReq, AvCodes)
@@ -763,16 +763,16 @@ Friend Module Database
 
                 ' The fza, hst, ht triple that GetHaupValue needs to find the haupttyp row for
                 ' the ht name.
-                Dim AvCodeArr As Array = New Object(2) {dr("fzaCode"), dr("hstCode"), dr("htCode")}
+                Dim haupttypKey As Array = New Object(2) {dr("fzaCode"), dr("hstCode"), dr("htCode")}
 
-                RescueInfo.fza = getKeyValueCode(dr("fzaCode").ToString, CType(GetHaupValue(dr("fzaCode").ToString, CType(benennungsklasseFza, String), AvCodeArr, Lang), String))
-                RescueInfo.hst = getKeyValueCode(dr("hstCode").ToString, CType(GetHaupValue(dr("hstCode").ToString, CType(benennungsklasseHst, String), AvCodeArr, Lang), String))
-                RescueInfo.ht = getKeyValueCode(dr("htCode").ToString, CType(GetHaupValue(dr("htCode").ToString, CType(benennungsklasseHt, String), AvCodeArr, Lang), String))
+                RescueInfo.fza = getKeyValueCode(dr("fzaCode").ToString, CType(GetHaupValue(dr("fzaCode").ToString, CType(benennungsklasseFza, String), haupttypKey, Lang), String))
+                RescueInfo.hst = getKeyValueCode(dr("hstCode").ToString, CType(GetHaupValue(dr("hstCode").ToString, CType(benennungsklasseHst, String), haupttypKey, Lang), String))
+                RescueInfo.ht = getKeyValueCode(dr("htCode").ToString, CType(GetHaupValue(dr("htCode").ToString, CType(benennungsklasseHt, String), haupttypKey, Lang), String))
 
                 ' A seven-element layout read by index: 0 fza, 1 hst, 2 ht, 3 motor, 4
                 ' karosserie, 5 av1, 6 av2. GetAvValues and GetDistinctUtList depend on these
                 ' positions.
-                Dim sonstigeAv1List As String() = New String() {dr("fzaCode").ToString, dr("hstCode").ToString, dr("htCode").ToString, dr("motorAvCode").ToString, dr("karosserieAvCode").ToString, dr("sonstigeAv1Code").ToString, dr("sonstigeAv2Code").ToString}
+                Dim rowCodes As String() = New String() {dr("fzaCode").ToString, dr("hstCode").ToString, dr("htCode").ToString, dr("motorAvCode").ToString, dr("karosserieAvCode").ToString, dr("sonstigeAv1Code").ToString, dr("sonstigeAv2Code").ToString}
 
                 If VINReq Then
                     Dim utCodeLst As List(Of keyValueType) = New List(Of keyValueType)
@@ -782,13 +782,13 @@ Friend Module Database
                     RescueInfo.utList = utCodeLst.ToArray
 
                 Else
-                    RescueInfo.utList = CType(GetDistinctUtList(hsn, tsn, sonstigeAv1List), keyValueType())
+                    RescueInfo.utList = CType(GetDistinctUtList(hsn, tsn, rowCodes), keyValueType())
                 End If
 
-                RescueInfo.motorAv = getKeyValueCode(dr("motorAvCode").ToString, CType(GetAvValues("MOTOR", sonstigeAv1List, CType(benennungsklasseAv, String), Lang), String))
-                RescueInfo.karosserieAv = getKeyValueCode(dr("karosserieAvCode").ToString, CType(GetAvValues("KAROSSERIE", sonstigeAv1List, CType(benennungsklasseAv, String), Lang), String))
-                RescueInfo.sonstigeAv1 = getKeyValueCode(dr("sonstigeAv1Code").ToString, CType(GetAvValues("AV1", sonstigeAv1List, CType(benennungsklasseAv, String), Lang), String))
-                RescueInfo.sonstigeAv2 = getKeyValueCode(dr("sonstigeAv2Code").ToString, CType(GetAvValues("AV2", sonstigeAv1List, CType(benennungsklasseAv, String), Lang), String))
+                RescueInfo.motorAv = getKeyValueCode(dr("motorAvCode").ToString, CType(GetAvValues("MOTOR", rowCodes, CType(benennungsklasseAv, String), Lang), String))
+                RescueInfo.karosserieAv = getKeyValueCode(dr("karosserieAvCode").ToString, CType(GetAvValues("KAROSSERIE", rowCodes, CType(benennungsklasseAv, String), Lang), String))
+                RescueInfo.sonstigeAv1 = getKeyValueCode(dr("sonstigeAv1Code").ToString, CType(GetAvValues("AV1", rowCodes, CType(benennungsklasseAv, String), Lang), String))
+                RescueInfo.sonstigeAv2 = getKeyValueCode(dr("sonstigeAv2Code").ToString, CType(GetAvValues("AV2", rowCodes, CType(benennungsklasseAv, String), Lang), String))
                 ' Pads fza to 2, hst to 3 and lfnr to 4 digits and joins them with "-".
                 ' Example: 1, 42, 7 gives "01-042-0007". PadLeft never shortens, so longer
                 ' values are kept whole.
@@ -800,8 +800,7 @@ Friend Module Database
             Return VehicleRescueInfoList
         End Function
 
-        Public Function getFinalList(ByVal hsn As String, ByVal tsn As String, ByVal mAvCodelist As List(Of Integer), ByVal mKarosserieCodelist As List(Of Integer), ByVal mAv1Codelist As List(Of Integer), ByVal mAv2Codelist As List(Of Integer), ByVal VINReq As Boolean, ByVal AvCodes As Array)
-            Dim dt As DataTable
+        Public Function getFinalList(ByVal hsn As String, ByVal tsn As String, ByVal uMotorAvCodeList As List(Of Integer), ByVal uKarosserieAvCodeList As List(Of Integer), ByVal uAv1CodeList As List(Of Integer), ByVal uAv2CodeList As List(Of Integer), ByVal VINReq As Boolean, ByVal AvCodes As Array)
             Dim strsql As String = ""
             Dim vParameters As New List(Of SQLiteParameter)
             If VINReq Then
@@ -812,16 +811,15 @@ Friend Module Database
                 ' combine. Rows (motor 1, karosserie 2) and (motor 3, karosserie 4) also admit
                 ' (1, 4). The code lists are Integer lists written into the SQL text, while
                 ' fza, hst and ht go through parameters.
-                strsql = "select distinct z.fzaCode,z.hstCode,z.htCode,z.motorAvCode,z.karosserieAvCode,z.sonstigeAv1Code,z.sonstigeAv2Code,z.lfnr from zuordnung z " & ("where z.fzaCode=@fzaCode and z.hstCode=@hstCode and z.htCode=@htCode ") & "and z.motorAvCode in (" & String.Join(", ", TimerSettings.getStringArrayForList(mAvCodelist)) & ") and z.karosserieAvCode in (" & String.Join(", ", TimerSettings.getStringArrayForList(mKarosserieCodelist)) & ")" & "and z.sonstigeAv1Code in (" & String.Join(", ", TimerSettings.getStringArrayForList(mAv1Codelist)) & ") and sonstigeAv2Code in (" & String.Join(", ", TimerSettings.getStringArrayForList(mAv2Codelist)) & ")"
+                strsql = "select distinct z.fzaCode,z.hstCode,z.htCode,z.motorAvCode,z.karosserieAvCode,z.sonstigeAv1Code,z.sonstigeAv2Code,z.lfnr from zuordnung z " & ("where z.fzaCode=@fzaCode and z.hstCode=@hstCode and z.htCode=@htCode ") & "and z.motorAvCode in (" & String.Join(", ", TimerSettings.getStringArrayForList(uMotorAvCodeList)) & ") and z.karosserieAvCode in (" & String.Join(", ", TimerSettings.getStringArrayForList(uKarosserieAvCodeList)) & ")" & "and z.sonstigeAv1Code in (" & String.Join(", ", TimerSettings.getStringArrayForList(uAv1CodeList)) & ") and sonstigeAv2Code in (" & String.Join(", ", TimerSettings.getStringArrayForList(uAv2CodeList)) & ")"
             Else
                 vParameters.Add(New SQLiteParameter("@hsn", hsn))
                 vParameters.Add(New SQLiteParameter("@tsn", tsn))
                 ' Without VINReq, the vehicle is found through utvHsnTsn by hsn/tsn instead of
                 ' a fixed fza/hst/ht triple. utCode does not restrict this query.
-                strsql = "select distinct z.fzaCode,z.hstCode,z.htCode,z.motorAvCode,z.karosserieAvCode,z.sonstigeAv1Code,z.sonstigeAv2Code,z.lfnr from zuordnung z inner join utvHsnTsn h on z.fzaCode=h.fzaCode where z.hstCode=h.hstCode and z.htCode=h.htCode " & "and h.hsn=@hsn and h.tsn=@tsn " & "and z.motorAvCode in (" + String.Join(", ", TimerSettings.getStringArrayForList(mAvCodelist)) + ") and z.karosserieAvCode in (" + String.Join(", ", TimerSettings.getStringArrayForList(mKarosserieCodelist)) + ")" & "and z.sonstigeAv1Code in (" + String.Join(", ", TimerSettings.getStringArrayForList(mAv1Codelist)) + ") and sonstigeAv2Code in (" + String.Join(", ", TimerSettings.getStringArrayForList(mAv2Codelist)) + ")"
+                strsql = "select distinct z.fzaCode,z.hstCode,z.htCode,z.motorAvCode,z.karosserieAvCode,z.sonstigeAv1Code,z.sonstigeAv2Code,z.lfnr from zuordnung z inner join utvHsnTsn h on z.fzaCode=h.fzaCode where z.hstCode=h.hstCode and z.htCode=h.htCode " & "and h.hsn=@hsn and h.tsn=@tsn " & "and z.motorAvCode in (" + String.Join(", ", TimerSettings.getStringArrayForList(uMotorAvCodeList)) + ") and z.karosserieAvCode in (" + String.Join(", ", TimerSettings.getStringArrayForList(uKarosserieAvCodeList)) + ")" & "and z.sonstigeAv1Code in (" + String.Join(", ", TimerSettings.getStringArrayForList(uAv1CodeList)) + ") and sonstigeAv2Code in (" + String.Join(", ", TimerSettings.getStringArrayForList(uAv2CodeList)) + ")"
             End If
-            dt = dbReadDataTable(strsql, vParameters.ToArray())
-            Return dt
+            Return dbReadDataTable(strsql, vParameters.ToArray())
         End Function
 
         ''' <summary>
@@ -829,7 +827,7 @@ Friend Module Database
         ''' empty value.
         ''' </summary>
         Public Function GetDistinctUtList(ByVal hsn As String, ByVal tsn As String, ByVal Av As Array)
-            Dim unoUtList As New List(Of keyValueType)
+            Dim utList As New List(Of keyValueType)
             Dim strsql As String = ""
             strsql = "select distinct utvHsnTsn.utCode from utvHsnTsn, utvAv where hsn = @hsn and tsn = @tsn And utvHsnTsn.fzaCode = @fzaCode And " & ("utvHsnTsn.hstCode = @hstCode And  utvHsnTsn.htCode = @htCode")
             Dim dt As DataTable = dbReadDataTable(strsql, _
@@ -840,10 +838,10 @@ Friend Module Database
                 New SQLiteParameter("@htCode", Convert.ToString(Av(2))))
             If dt.Rows.Count > 0 Then
                 For Each rs As DataRow In dt.Rows
-                    unoUtList.Add(getKeyValueCode(rs("utCode").ToString))
+                    utList.Add(getKeyValueCode(rs("utCode").ToString))
                 Next
             End If
-            Return unoUtList.ToArray
+            Return utList.ToArray
         End Function
 
         ''' <summary>
@@ -928,17 +926,17 @@ Friend Module Database
                     If stripAvVector = False Then
                         mAvVectorFilterList.Add(CType(row(4), String))
                     Else
-                        mAvVectorFilterList.Add(CType(0, String))
+                        mAvVectorFilterList.Add("0")
                     End If
                 Next
             Else
                 ' With no rows, each list gets a single 0, so the IN lists built from them in
                 ' getAvCodeList are never empty.
-                mFzaCodeFilterList.Add(CType("0", Integer))
-                mHstCodeFilterList.Add(CType("0", Integer))
-                mHtCodeFilterList.Add(CType("0", Integer))
-                mUtCodeFilterList.Add(CType("0", Integer))
-                mAvVectorFilterList.Add(CType("0", String))
+                mFzaCodeFilterList.Add(0)
+                mHstCodeFilterList.Add(0)
+                mHtCodeFilterList.Add(0)
+                mUtCodeFilterList.Add(0)
+                mAvVectorFilterList.Add("0")
             End If
             Return vDataTable
         End Function
@@ -1013,7 +1011,7 @@ Friend Module Database
             Else
                 ' A single 0 keeps the IN lists built from this set non-empty when no ut code
                 ' is found.
-                mUtFilterList.Add(CType("0", Integer))
+                mUtFilterList.Add(0)
             End If
         End Sub
 
@@ -1088,29 +1086,29 @@ Friend Module Database
                                 vTsn = CType(vDataTable.Rows(0)(1), String)
                             End If
                         Else
-                            Dim vLicensePlateCharList() As String
+                            Dim vHsnTsnParts() As String
                             ' Without a stored plate, the input is read as "<HSN>-<TSN>", for
                             ' example "__603-5".
-                            vLicensePlateCharList = vLicensePlate.Replace("_", "").Split("-"c)
+                            vHsnTsnParts = vLicensePlate.Replace("_", "").Split("-"c)
 
-                            If vLicensePlateCharList.Length <> 2 Then
+                            If vHsnTsnParts.Length <> 2 Then
                                 MsgBox("Eingabe hat nicht das notwendige Format <HSN>-<TSN>!", MsgBoxStyle.Critical)
                             Else
                                 Dim tmpStr As String = ""
                                 ' HSN may have at most 4 characters and TSN at most 3 after
                                 ' trimming.
-                                If vLicensePlateCharList(0).Trim.Length > 4 Or vLicensePlateCharList(1).Trim.Length > 3 Then
+                                If vHsnTsnParts(0).Trim.Length > 4 Or vHsnTsnParts(1).Trim.Length > 3 Then
                                     tmpStr = "Fehlerhafte Länge bei HSN/TSN:"
-                                    If vLicensePlateCharList(0).Trim.Length > 4 Then
-                                        tmpStr = tmpStr & vbNewLine & "  " & "Länge der HSN '" & vLicensePlateCharList(0).Trim & "' " & vLicensePlateCharList(0).Trim.Length & " maximale HSN-Länge: 4"
+                                    If vHsnTsnParts(0).Trim.Length > 4 Then
+                                        tmpStr = tmpStr & vbNewLine & "  " & "Länge der HSN '" & vHsnTsnParts(0).Trim & "' " & vHsnTsnParts(0).Trim.Length & " maximale HSN-Länge: 4"
                                     End If
-                                    If vLicensePlateCharList(1).Trim.Length > 3 Then
-                                        tmpStr = tmpStr & vbNewLine & "  " & "Länge der TSN '" & vLicensePlateCharList(1).Trim & "' " & vLicensePlateCharList(1).Trim.Length & ", maximale TSN-Länge: 3"
+                                    If vHsnTsnParts(1).Trim.Length > 3 Then
+                                        tmpStr = tmpStr & vbNewLine & "  " & "Länge der TSN '" & vHsnTsnParts(1).Trim & "' " & vHsnTsnParts(1).Trim.Length & ", maximale TSN-Länge: 3"
                                     End If
                                     MsgBox(tmpStr, MsgBoxStyle.Critical)
                                 Else
-                                    vHsn = vLicensePlateCharList(0).Trim
-                                    vTsn = vLicensePlateCharList(1).Trim
+                                    vHsn = vHsnTsnParts(0).Trim
+                                    vTsn = vHsnTsnParts(1).Trim
                                 End If
                             End If
                         End If
@@ -1153,8 +1151,8 @@ Friend Module Database
             Catch ex As Exception
 
                 If (getvehicledataresp IsNot Nothing) Then
-                    Status.messageCode = CInt(getvehicledataresp.responseStatus.status.messageCode.ToString())
-                    Status.severityCode = CShort(getvehicledataresp.responseStatus.status.severityCode.ToString())
+                    Status.messageCode = getvehicledataresp.responseStatus.status.messageCode
+                    Status.severityCode = getvehicledataresp.responseStatus.status.severityCode
                     Status.messageCodeSpecified = True
                     Status.severityCodeSpecified = True
                     Status.severityText = getvehicledataresp.responseStatus.status.severityText
@@ -1166,7 +1164,7 @@ Friend Module Database
                     Status.messageCodeSpecified = True
                     Status.severityCodeSpecified = True
                     Status.severityText = "Error Fetching VehicleData"
-                    Status.Value = ex.Message.ToString()
+                    Status.Value = ex.Message
                 End If
 
             End Try
@@ -1184,8 +1182,7 @@ Friend Module Database
 
 
         Public Function getServiceVehicleDataFromVIN(ByRef bradalinVehicleRequestType As getBradalinBasicVehicleIdentificationDataRequestType) As getVehicleDataResponseType
-            Dim VehicleObj As New Global.dorsario.utility.TimerSettings
-            Return VehicleObj.GetVehicleDataforVIN(bradalinVehicleRequestType)
+            Return New Global.dorsario.utility.TimerSettings().GetVehicleDataForVIN(bradalinVehicleRequestType)
         End Function
 
         Public Function UserInteractionRequired(requestedtype As String) As Boolean
@@ -1340,7 +1337,7 @@ Friend Module Database
 
         End Function
 
-        Public Function GetCountryList(ByVal CountryCode As String)
+        Public Function isCountryInList(ByVal CountryCode As String)
             Dim strsql As String = String.Empty
             Dim dt As DataTable = Nothing
 
@@ -1440,18 +1437,18 @@ Friend Module Database
         Public Function GetUtCode(ByVal hsn As String, ByVal tsn As String) As List(Of Integer)
             Dim strsql As String = ""
             Dim dt As DataTable
-            Dim unoUtCodeList As New List(Of Integer)
+            Dim utCodeList As New List(Of Integer)
 
             strsql = "select distinct utvAv.utCode from utvAv, utvHsnTsn, zuordnung z where utvHsnTsn.fzaCode = utvAv.fzaCode and utvHsnTsn.hstCode = utvAv.hstCode and utvHsnTsn.htCode = utvAv.htCode and utvHsnTsn.utCode = utvAv.utCode and utvHsnTsn.utvCode = utvAv.utvCode and z.fzaCode = utvAv.fzaCode and z.hstCode = utvAv.hstCode and z.htCode = utvAv.htCode and z.utCode = utvAv.utCode and utvHsnTsn.hsn = @hsn and utvHsnTsn.tsn = @tsn"
             dt = dbReadDataTable(strsql, New SQLiteParameter("@hsn", hsn), New SQLiteParameter("@tsn", tsn))
             If dt.Rows.Count > 0 Then
                 For Each r As Object In dt.Rows
-                    unoUtCodeList.Add(r(0))
+                    utCodeList.Add(r(0))
                 Next
             Else
-                unoUtCodeList.Add(CType("0", Integer))
+                utCodeList.Add(0)
             End If
-            Return unoUtCodeList
+            Return utCodeList
         End Function
 
         ''' <summary>

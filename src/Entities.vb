@@ -1,4 +1,3 @@
-Imports dorsario.dorsario
 Imports dorsario.utility
 
 ''' <summary>

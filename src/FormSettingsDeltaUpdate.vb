@@ -38,7 +38,7 @@ Public Class FormSettingsDeltaUpdate
         mDictionary = New Dictionary(Of String, String)
         ' Keys are the stored update types ("daily", "weekly" and the empty key for none); values
         ' are the display texts.
-        mDictionary = CType(mApplicationSettings.getUpdateType(), Dictionary(Of String, String))
+        mDictionary = CType(mApplicationSettings.getUpdateTypes(), Dictionary(Of String, String))
         Me.cbUpdateType.DataSource = New System.Windows.Forms.BindingSource(mDictionary, Nothing)
         Me.cbUpdateType.DisplayMember = "Value"
         Me.cbUpdateType.ValueMember = "Key"

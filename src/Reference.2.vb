@@ -5,7 +5,7 @@ Imports System
 
 
 ''' <summary>
-''' Each of these three handlers takes the sender and a completion args type of its own, so the
+''' Each of these four handlers takes the sender and a completion args type of its own, so the
 ''' handlers cannot be swapped between the three events.
 ''' </summary>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.0.30319.1")>  _

@@ -18,13 +18,10 @@ Public Class ResourceHelper
     End Function
 
     Public Shared Function getMessage(ByVal uMessageKey As String, Optional ByVal uMessageParams() As String = Nothing) As String
-        Dim messageContent As String
         mResourceManager = My.Resources.BradalinResource.ResourceManager
-        Dim culture As CultureInfo = Thread.CurrentThread.CurrentCulture
 
         ' GetString returns Nothing for a missing key, and formatMessage turns that into "".
-        messageContent = mResourceManager.GetString(uMessageKey, culture)
-        Return formatMessage(messageContent, uMessageParams)
+        Return formatMessage(mResourceManager.GetString(uMessageKey, Thread.CurrentThread.CurrentCulture), uMessageParams)
     End Function
 
     ''' <summary>

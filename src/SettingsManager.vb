@@ -89,7 +89,6 @@ Public Class SettingsManager
         ' The default for a control that was not registered is scaled once, below, as a registered
         ' font is.
         Dim lScaledFont As Font = New Font("Microsoft Sans Serif", 8)
-        Dim lStyle As FontStyle = uFontStyle
         For Each lKvp As KeyValuePair(Of String, Font) In mFormControlFontList
             If uForm + "|" + uControlName = lKvp.Key Then
                 lScaledFont = lKvp.Value
@@ -101,7 +100,7 @@ Public Class SettingsManager
         ' the size, level 1 multiplies it by ScaleFactor once, and level -1 divides by it once.
         lScaledFont = New Font(lScaledFont.Name, (lScaledFont.Size * (Math.Pow(DorsarioSettings.ScaleFactor, getUserConfiguration.appScale.scaleLevel))))
         ' Applies the requested style; the registered font's own style is not kept.
-        lScaledFont = New Font(lScaledFont, lStyle)
+        lScaledFont = New Font(lScaledFont, uFontStyle)
 
         Return lScaledFont
     End Function
@@ -259,12 +258,9 @@ Public Class SettingsManager
     ''' </summary>
     Public Function getWebServiceAdapter(Optional ByVal uReinit As Boolean = False) As DorsarioAdapterService
         If mDorsarioAdapterService Is Nothing Or uReinit Then
-            Dim lServerUrl As String = ""
-
             mDorsarioAdapterService = New DorsarioAdapterService
             mDorsarioAdapterService.Timeout = 100000
-            lServerUrl = getSettings.clientSettings.serverDorsario + "/" + mDorsarioWebserviceAdapter
-            mDorsarioAdapterService.Url = lServerUrl
+            mDorsarioAdapterService.Url = getSettings.clientSettings.serverDorsario + "/" + mDorsarioWebserviceAdapter
 
             attachProxy(mDorsarioAdapterService)
         End If
@@ -292,7 +288,7 @@ Public Class SettingsManager
                 End If
 
                 If lProxy.Address Is Nothing Then : Util.writeToLog(Util.logMessageAction.LOG, "use system proxy with unspecified address!")
-                Else : Util.writeToLog(Util.logMessageAction.LOG, "use system proxy with uri '" & lProxy.Address.AbsoluteUri.ToString & "'")
+                Else : Util.writeToLog(Util.logMessageAction.LOG, "use system proxy with uri '" & lProxy.Address.AbsoluteUri & "'")
                 End If
 
             Case DorsarioSettings.ProxyConfigType.MANUAL
@@ -450,7 +446,7 @@ Public Class SettingsManager
         Dim lUserConfiguration As DorsarioSettings.UserConfiguration = Nothing
 
         For Each lUserConfiguration In mSettings.userSettingsList
-            If lUserConfiguration.user.ToLower = SystemInformation.UserName.ToString.ToLower Then
+            If lUserConfiguration.user.ToLower = SystemInformation.UserName.ToLower Then
                 lIndexToReplaceNew = lCntr
                 lUserConfiguration = mSettings.userSettingsList(lIndexToReplaceNew)
             End If
@@ -471,11 +467,7 @@ Public Class SettingsManager
     End Function
 
     Public Function getProxyPassword(ByVal uEncryptedPassword As String) As String
-        Dim lPlainPassword As String
-
-        lPlainPassword = PropertyProtector.Decrypt(uEncryptedPassword, PropertyProtector.PropertyType.ProxyPassword)
-
-        Return lPlainPassword
+        Return PropertyProtector.Decrypt(uEncryptedPassword, PropertyProtector.PropertyType.ProxyPassword)
     End Function
 
     ''' <summary>
@@ -491,7 +483,7 @@ Public Class SettingsManager
         Dim lUserConfiguration As DorsarioSettings.UserConfiguration
 
         For Each lUserConfiguration In mSettings.userSettingsList
-            If lUserConfiguration.user.ToLower = SystemInformation.UserName.ToString.ToLower Then
+            If lUserConfiguration.user.ToLower = SystemInformation.UserName.ToLower Then
                 If lindexToReplaceNew = -1 Then
                     lindexToReplaceNew = lCntr
                 Else
@@ -529,7 +521,7 @@ Public Class SettingsManager
         Dim lUserConfiguration As Object
 
         For Each lUserConfiguration In mSettings.userSettingsList
-            If lUserConfiguration.user = SystemInformation.UserName.ToString Then
+            If lUserConfiguration.user = SystemInformation.UserName Then
                 If lIndexToReplaceNew = -1 Then
                     lIndexToReplaceNew = lCntr
                 Else
@@ -822,7 +814,7 @@ Public Class SettingsManager
         Dim lSettings As DorsarioSettings.ClientConfiguration = mSettings.clientSettings
 
         ' Stored by member name, not by numeric value.
-        lSettings.updateStatus = CType(uUpdateStatus, [Enum]).ToString
+        lSettings.updateStatus = uUpdateStatus.ToString
 
         mSettings.clientSettings = lSettings
         Save(mSettings)
@@ -971,7 +963,7 @@ Public Class SettingsManager
         Return CheckDatabaseAndGet(Me, uDatabaseFile)
     End Function
 
-    Friend Function DatabaseSetting(ByVal uDatabaseFile As String, ByRef mClientDatabase As ClientDatabase, Optional ByVal dataReloadRequired As Boolean = True) As ClientDatabase
+    Friend Function DatabaseSetting(ByVal uDatabaseFile As String, ByRef uClientDatabase As ClientDatabase, Optional ByVal dataReloadRequired As Boolean = True) As ClientDatabase
         If Not Directory.Exists(Path.GetDirectoryName(uDatabaseFile)) Then
             Throw New exceptions.ClientDatabaseNotFoundException(uDatabaseFile, True)
         End If
@@ -979,7 +971,7 @@ Public Class SettingsManager
         ' When no reload is required, the passed database is returned and the settings stay
         ' unchanged.
         If dataReloadRequired Then Return CheckDatabaseAndGet(Me, uDatabaseFile)
-        Return mClientDatabase
+        Return uClientDatabase
     End Function
 
     ''' <summary>
@@ -1051,8 +1043,7 @@ Public Class SettingsManager
     ''' they are.
     ''' </summary>
     Public Function getLanguageOrderFromSettings()
-        Dim lLanguagePriority As Array = getUserConfiguration().dataLanguagePriority.lang
-        Return lLanguagePriority
+        Return getUserConfiguration().dataLanguagePriority.lang
     End Function
 #Region "Patches"
     Public Sub setPatchFile(ByVal uFileInfo As Object)

@@ -119,13 +119,10 @@ Public Class WTSClientService
             Err.Raise(Err.LastDllError, Err.Source, "Error with the wtsQuerySessionInfo command " & Err.LastDllError)
 
         End If
-        Dim clientIPAddress As String
         ' Only an IPv4 client address (AF_INET) has its four bytes at 2 to 5.
         If clientADDR.AddressFamily <> Net.Sockets.AddressFamily.InterNetwork Then Return Nothing
-        clientIPAddress = Trim(clientADDR.Address(2) & "." & clientADDR.Address(3) & "." & _
-                          clientADDR.Address(4) & "." & clientADDR.Address(5))
-
-        Return clientIPAddress
+        Return Trim(clientADDR.Address(2) & "." & clientADDR.Address(3) & "." & _
+                    clientADDR.Address(4) & "." & clientADDR.Address(5))
     End Function
 
 

@@ -326,7 +326,7 @@ Public Class UpdateTests
 								  lSettings.setUpdateType("daily")
 								  lSettings.setUpdateTime(Now.AddMinutes(2).ToString("HH:mm"))
 								  lSettings.setLastUpdate(Stamp(Now.AddHours(-1)))
-								  dorsario.utility.TimerSettings.timerSettings(New dorsario.SettingsManager(), lTimerSettings, mFixture.Window)
+								  dorsario.utility.TimerSettings.initialize(New dorsario.SettingsManager(), lTimerSettings, mFixture.Window)
 							  End Sub)
 			Assert.Null(MainWindowFixture.WaitFor(Function() mFixture.OnWindow(Function() Application.OpenForms.OfType(Of dorsario.FormUpdateResult)().FirstOrDefault()), 2))
 
@@ -337,7 +337,7 @@ Public Class UpdateTests
 								  lSettings.setLastUpdate(Stamp(Now.AddMinutes(-30)))
 							  End Sub)
 			lServer.Change(Path.Combine("pdf", "de-042-0000.pdf"), Text.Encoding.ASCII.GetBytes("%PDF-1.4 new notice"))
-			Assert.Equal("database 0 0 0 0|pdf 1 0 0 1|image 0 0 0 0", RunAndReadResult(mFixture, Sub() dorsario.utility.TimerSettings.timerSettings(New dorsario.SettingsManager(), lTimerSettings, mFixture.Window)))
+			Assert.Equal("database 0 0 0 0|pdf 1 0 0 1|image 0 0 0 0", RunAndReadResult(mFixture, Sub() dorsario.utility.TimerSettings.initialize(New dorsario.SettingsManager(), lTimerSettings, mFixture.Window)))
 		End Using
 	End Sub
 End Class

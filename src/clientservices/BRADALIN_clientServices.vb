@@ -91,9 +91,9 @@ Class BradalinClientService
 
                 ' Suche über das Kennzeichen
                 If bradalinBasicVehicleIdentificationDataRequest.vehicleKey.licence IsNot Nothing And bradalinBasicVehicleIdentificationDataRequest.vehicleKey.vin Is Nothing Then
-                    ' And evaluates both sides, so GetCountryList is also called with Nothing. A
+                    ' And evaluates both sides, so isCountryInList is also called with Nothing. A
                     ' null country code is never rejected here, only an unknown non-null one.
-                    If Not ClientDB.GetCountryList(bradalinBasicVehicleIdentificationDataRequest.vehicleKey.licence.countryCode) And bradalinBasicVehicleIdentificationDataRequest.vehicleKey.licence.countryCode IsNot Nothing Then
+                    If Not ClientDB.isCountryInList(bradalinBasicVehicleIdentificationDataRequest.vehicleKey.licence.countryCode) And bradalinBasicVehicleIdentificationDataRequest.vehicleKey.licence.countryCode IsNot Nothing Then
                         Dim countryStatus As Array = {"50004", "True", "1", "True", String.Empty, ClientDB.GetNotificationText(clientLanguage, "CountryCodeError")}
                         response.responseStatus = responseStatus
                         response.responseStatus.status = SetStatusCodeAndMessage(countryStatus)
@@ -184,10 +184,9 @@ Class BradalinClientService
                             Dim vinRescueSheets As List(Of vehicleAndRescueSheetDataType) = New List(Of vehicleAndRescueSheetDataType)()
                             Dim hsnTsnRescueSheets As List(Of vehicleAndRescueSheetDataType) = New List(Of vehicleAndRescueSheetDataType)()
                             Dim vinLookupSucceeded As Boolean = True
-                            Dim vinResponse As getVehicleDataResponseType = New getVehicleDataResponseType()
                             Dim vinDataList As List(Of vinDataType) = New List(Of vinDataType)()
 
-                            vinResponse = ClientDB.getServiceVehicleDataFromVIN(bradalinBasicVehicleIdentificationDataRequest)
+                            Dim vinResponse As getVehicleDataResponseType = ClientDB.getServiceVehicleDataFromVIN(bradalinBasicVehicleIdentificationDataRequest)
 
                             If vinResponse.vinData IsNot Nothing Then
                                 For vinIndex As Integer = 0 To vinResponse.vinData.Count - 1
@@ -232,7 +231,7 @@ Class BradalinClientService
                                         If vinResponse.vinData(vinIndex).vehicleColour IsNot Nothing AndAlso vinResponse.vinData(vinIndex).vehicleColour.Length > 0 AndAlso (vinResponse.vinData(vinIndex).vehicleColour(0).ToString() IsNot Nothing And Not vinResponse.vinData(vinIndex).vehicleColour(0).ToString() = String.Empty) Then
                                             colour = vinResponse.vinData(vinIndex).vehicleColour(0).ToString()
                                         Else
-                                            colour = String.Empty.ToString()
+                                            colour = String.Empty
                                         End If
 
                                         vinData.datECode = datECode
@@ -242,7 +241,7 @@ Class BradalinClientService
 
                                         ' utCodes is joined with ", ", so splitting on "," and
                                         ' taking index 0 passes only the first UT code.
-                                        rescueSheetList = ClientDB.GetRescueSheetVehicleList(hsn, tsn, avList, motorAvCodes, bodyAvCodes, otherAv1Codes, otherAv2Codes, True, datCodeParts, utCodes.Split(","c)(0).ToString(), bradalinBasicVehicleIdentificationDataRequest.dataLanguagePriority)
+                                        rescueSheetList = ClientDB.GetRescueSheetVehicleList(hsn, tsn, avList, motorAvCodes, bodyAvCodes, otherAv1Codes, otherAv2Codes, True, datCodeParts, utCodes.Split(","c)(0), bradalinBasicVehicleIdentificationDataRequest.dataLanguagePriority)
 
                                         If rescueSheetList.Count > 0 Then
                                             For Each rescueSheet As vehicleAndRescueSheetDataType In rescueSheetList
@@ -332,14 +331,14 @@ Class BradalinClientService
     ''' "False" for Convert.ToBoolean.
     ''' </summary>
     Private Function SetStatusCodeAndMessage(ByVal Status As Array) As statusType
-        Dim statusCode As New statusType()
-        statusCode.messageCode = Convert.ToInt32(Status(0))
-        statusCode.messageCodeSpecified = Convert.ToBoolean(Status(1))
-        statusCode.severityCode = Convert.ToInt16(Status(2))
-        statusCode.severityCodeSpecified = Convert.ToBoolean(Status(3))
-        statusCode.severityText = Convert.ToString(Status(4))
-        statusCode.Value = Status(5).ToString()
-        Return statusCode
+        Dim lStatus As New statusType()
+        lStatus.messageCode = Convert.ToInt32(Status(0))
+        lStatus.messageCodeSpecified = Convert.ToBoolean(Status(1))
+        lStatus.severityCode = Convert.ToInt16(Status(2))
+        lStatus.severityCodeSpecified = Convert.ToBoolean(Status(3))
+        lStatus.severityText = Convert.ToString(Status(4))
+        lStatus.Value = Status(5).ToString()
+        Return lStatus
     End Function
 
 #End Region
@@ -391,7 +390,7 @@ Class BradalinClientServiceHost
 
     Public Shared Sub startService(ByVal uPort As String)
         Dim ntAccount As String = String.Empty
-        Dim uri As String = String.Empty
+        Dim netshArguments As String = String.Empty
 
         ' Ermitteln des NT Accounts der Anwendung
         Dim sid = New System.Security.Principal.SecurityIdentifier("S-1-1-0")
@@ -399,11 +398,11 @@ Class BradalinClientServiceHost
         ntAccount = sid.Translate(GetType(System.Security.Principal.NTAccount)).ToString
 
         ' Erstellen der benötigten URI zur Portfreigabe
-        uri = "http add urlacl url=http://+:" + uPort + "/BradalinClientServices user=\\" + ntAccount + " listen=yes"
+        netshArguments = "http add urlacl url=http://+:" + uPort + "/BradalinClientServices user=\\" + ntAccount + " listen=yes"
 
         ' Erstellen der StartInfo um zu kschecken ob der Port bereits reserviert wurde,
         ' und der user der url berechtigt ist
-        Dim startInfo = New ProcessStartInfo("netsh", uri)
+        Dim startInfo = New ProcessStartInfo("netsh", netshArguments)
 
         ' Als Administrator ausführen; the verb takes effect only through ShellExecute
         startInfo.Verb = "runas"

@@ -57,16 +57,16 @@ Friend Class RescueCardIdTextBox
         Set(ByVal value As Integer)
             ' EM_POSFROMCHAR has no position past the last character. The setter takes the last
             ' character's position and adds that character's drawn width.
-            Dim width As Integer
-            Dim point, lPoint As Integer
+            Dim x As Integer
+            Dim y, lPosition As Integer
 
             ' Use this if you go past the text length. It's not 100% reliable though. (Because of Calibri and its weird sized characters)
             If value >= TextLength Then
                 ' Set the value you want
                 value = TextLength - 1
 
-                Dim mControlDraw As Graphics = Me.CreateGraphics()
-                Dim lhDC As IntPtr = mControlDraw.GetHdc()
+                Dim lGraphics As Graphics = Me.CreateGraphics()
+                Dim lhDC As IntPtr = lGraphics.GetHdc()
                 Dim lhFont As IntPtr = Me.Font.ToHfont()
                 Dim lhOldFont As IntPtr = SelectObject(lhDC, lhFont)
                 Dim lRct As New RECT
@@ -76,57 +76,56 @@ Friend Class RescueCardIdTextBox
                 lRct.Bottom = Int32.MaxValue
 
                 If DrawText(lhDC, Strings.Right(Me.Text, 1), 1, lRct, DT_CALCRECT) = 0 Then Throw New Win32Exception
-                width = lRct.Right
+                x = lRct.Right
 
                 ' The previous font is restored before the device context is released, and the
                 ' font handle made by ToHfont is deleted.
                 SelectObject(lhDC, lhOldFont)
                 DeleteObject(lhFont)
-                mControlDraw.ReleaseHdc(lhDC)
-                mControlDraw.Dispose()
+                lGraphics.ReleaseHdc(lhDC)
+                lGraphics.Dispose()
             End If
 
-            ' Get the secondary character width coordinate.
-            lPoint = SendMessage(Handle, EM_POSFROMCHAR, New IntPtr(value), IntPtr.Zero).ToInt32
+            ' Get the secondary character x coordinate.
+            lPosition = SendMessage(Handle, EM_POSFROMCHAR, New IntPtr(value), IntPtr.Zero).ToInt32
 
-            ' Get the primary caret screen width coordinate.
-            width += WordConverter.LoWord(lPoint)
+            ' Get the primary caret screen x coordinate.
+            x += WordConverter.LoWord(lPosition)
 
             ' Get the caret screen height coordinate.
-            point = WordConverter.HiWord(lPoint)
+            y = WordConverter.HiWord(lPosition)
 
             ' Adjust the screen Y-coordinate according to the border style.
             Select Case BorderStyle
                 Case System.Windows.Forms.BorderStyle.Fixed3D
-                    point += 1
+                    y += 1
 
                 Case System.Windows.Forms.BorderStyle.FixedSingle
-                    point += 2
+                    y += 2
             End Select
 
             ' Set the screen coordinates for the caret 
-            If Not SetCaretPos(width, point) Then Throw New Win32Exception
+            If Not SetCaretPos(x, y) Then Throw New Win32Exception
         End Set
     End Property
 
 
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
-        Dim mFixedRescueCardId As String
-        Dim uPartRescueCardIdUA As String
-        Dim uPartRescueCardIdMFR As String
-        Dim uPartRescueCardIdCS As String
+        Dim lPartRescueCardIdUA As String
+        Dim lPartRescueCardIdMFR As String
+        Dim lPartRescueCardIdCS As String
 
 
         ' Determine caret position and selectedText of current textbox
-        Dim uCaretPos As Integer = CaretPosition
+        Dim lCaretPos As Integer = CaretPosition
 
         Select Case keyData
             Case Keys.Control Or Keys.Left
                 ' Ctrl+Left goes to the start of the current or previous group: caret 0-3 goes to
                 ' 0, 4-7 goes to 3, otherwise 7.
-                If uCaretPos < 4 Then
+                If lCaretPos < 4 Then
                     textRescueCardIdSetCaretPos(0)
-                ElseIf uCaretPos < 8 Then
+                ElseIf lCaretPos < 8 Then
                     textRescueCardIdSetCaretPos(3)
                 Else
                     textRescueCardIdSetCaretPos(7)
@@ -135,9 +134,9 @@ Friend Class RescueCardIdTextBox
             Case Keys.Control Or Keys.Right
                 ' Ctrl+Right goes from 0-1 to 3 and from 2-7 to 7. From 8 onward the caret stays.
                 ' The key is swallowed either way.
-                If uCaretPos < 2 Then
+                If lCaretPos < 2 Then
                     textRescueCardIdSetCaretPos(3)
-                ElseIf uCaretPos < 8 Then
+                ElseIf lCaretPos < 8 Then
                     textRescueCardIdSetCaretPos(7)
                 End If
                 Return True
@@ -145,37 +144,35 @@ Friend Class RescueCardIdTextBox
 
                 ' Enter rewrites each group as an integer, left-padded with zeros. For example, "
                 ' 1-23 -  45" becomes "01-023-0045". Integer.Parse throws on non-digit text.
-                uPartRescueCardIdUA = textRescueCardIdGetTextPart(0, 2).Trim.PadLeft(2, "0"c)
-                uPartRescueCardIdMFR = textRescueCardIdGetTextPart(3, 3).Trim.PadLeft(3, "0"c)
-                uPartRescueCardIdCS = textRescueCardIdGetTextPart(7, 4).Trim.PadLeft(4, "0"c)
+                lPartRescueCardIdUA = textRescueCardIdGetTextPart(0, 2).Trim.PadLeft(2, "0"c)
+                lPartRescueCardIdMFR = textRescueCardIdGetTextPart(3, 3).Trim.PadLeft(3, "0"c)
+                lPartRescueCardIdCS = textRescueCardIdGetTextPart(7, 4).Trim.PadLeft(4, "0"c)
 
-                mFixedRescueCardId = uPartRescueCardIdUA & "-" & uPartRescueCardIdMFR & "-" & uPartRescueCardIdCS
-
-                Text = mFixedRescueCardId
+                Text = lPartRescueCardIdUA & "-" & lPartRescueCardIdMFR & "-" & lPartRescueCardIdCS
 
                 Return MyBase.ProcessCmdKey(msg, keyData)
 
             Case Else
                 ' Begin: Only accept numeric values in section
-                If (keyData > 47 And keyData < 58) Or (keyData > 95 And keyData < 106) Then
+                If (keyData >= Keys.D0 And keyData <= Keys.D9) Or (keyData >= Keys.NumPad0 And keyData <= Keys.NumPad9) Then
                     ' Digits at position 11 or later are swallowed, which keeps the ID at 11
                     ' characters.
-                    If uCaretPos < 11 Then
-                        Me.SelectionStart = uCaretPos
+                    If lCaretPos < 11 Then
+                        Me.SelectionStart = lCaretPos
                         Me.SelectionLength = 1
                         ' The digit goes into the mask through its text, as Mono's MaskedTextBox
                         ' drops what is written to SelectedText.
                         Dim lProvider As MaskedTextProvider = Me.MaskedTextProvider
-                        lProvider.Replace(Strings.Right(keyData.ToString, 1), uCaretPos)
+                        lProvider.Replace(Strings.Right(keyData.ToString, 1), lCaretPos)
                         Me.Text = lProvider.ToString(True, True)
                         ' Positions 1 and 5 are followed by a separator, so the next input moves
                         ' to 3 or 7 instead of 2 or 6.
-                        If uCaretPos = 1 Or uCaretPos = 5 Then
-                            CaretPosition = uCaretPos + 3
-                            Me.SelectionStart = uCaretPos + 2
+                        If lCaretPos = 1 Or lCaretPos = 5 Then
+                            CaretPosition = lCaretPos + 3
+                            Me.SelectionStart = lCaretPos + 2
                         Else
-                            CaretPosition = uCaretPos + 2
-                            Me.SelectionStart = uCaretPos + 1
+                            CaretPosition = lCaretPos + 2
+                            Me.SelectionStart = lCaretPos + 1
                         End If
                         Me.SelectionLength = 0
                     End If
@@ -195,14 +192,14 @@ Friend Class RescueCardIdTextBox
         SelectionStart = uStartPos
         SelectionLength = uLength
         ' Mono gives blanks as prompt characters, Windows as spaces.
-        Dim uText As String = SelectedText.Replace(PromptChar, " "c).Trim
-        If uText = "" Then
-            uText = "0"
+        Dim lText As String = SelectedText.Replace(PromptChar, " "c).Trim
+        If lText = "" Then
+            lText = "0"
         End If
-        uText = Integer.Parse(uText).ToString
+        lText = Integer.Parse(lText).ToString
         CaretPosition = 0
         SelectionLength = 0
-        Return uText
+        Return lText
     End Function
 
     Private Sub textRescueCardIdSetCaretPos(ByVal uCaretPos As Integer)

@@ -1,7 +1,5 @@
 Imports System.Windows.Forms
 Imports System.Security.Cryptography
-Imports dorsario.appConfig
-Imports dorsario.fileOps
 Imports dorsario.utility
 #Region "generic exception classes"
 Namespace exceptions
@@ -322,24 +320,24 @@ End Class
 Public Class ServerErrorException
     Inherits Exception
 
-    Private _value As String : Private _responseStatus As responseStatusType
+    Private _serverAction As String : Private _responseStatus As responseStatusType
 
-    Public Sub New(uResponseStatus As responseStatusType, uValue As String)
+    Public Sub New(uResponseStatus As responseStatusType, uServerAction As String)
         _responseStatus = uResponseStatus
-        _value = uValue
+        _serverAction = uServerAction
     End Sub
 
     Public Function getResponseStatus() As responseStatusType
         Return _responseStatus
     End Function
 
-    Public Function getValue()
-        Return _value
+    Public Function getServerAction()
+        Return _serverAction
     End Function
 
     Public Sub showMessage()
         ' Show is not modal, so this returns while the dialog is still open.
-        Dim dialogWebRequestResult As New FormWebRequestResult(getResponseStatus, getValue)
+        Dim dialogWebRequestResult As New FormWebRequestResult(getResponseStatus, getServerAction)
         dialogWebRequestResult.Show()
     End Sub
 End Class
@@ -347,13 +345,13 @@ End Class
 Public Class ServerCommunicationException
     Inherits Exception
 
-    Private _value As String
+    Private _serverUrl As String
     Private _exception As Exception
     Private _proxyConfiguration As DorsarioSettings.ProxyConfiguration
 
-    Public Sub New(uException As Exception, uValue As String, uProxyConfiguration As DorsarioSettings.ProxyConfiguration)
+    Public Sub New(uException As Exception, uServerUrl As String, uProxyConfiguration As DorsarioSettings.ProxyConfiguration)
         _exception = uException
-        _value = uValue
+        _serverUrl = uServerUrl
         _proxyConfiguration = uProxyConfiguration
     End Sub
 
@@ -361,13 +359,13 @@ Public Class ServerCommunicationException
     ''' The proxy configuration is not set here; showMessage then reaches its Catch and shows no
     ''' proxy details.
     ''' </summary>
-    Public Sub New(uValue As String)
+    Public Sub New(uServerUrl As String)
         _exception = Nothing
-        _value = uValue
+        _serverUrl = uServerUrl
     End Sub
 
-    Public Function getValue() As String
-        Return _value
+    Public Function getServerUrl() As String
+        Return _serverUrl
     End Function
 
     Public Function getException() As Exception
@@ -375,7 +373,7 @@ Public Class ServerCommunicationException
     End Function
 
     Public Sub showMessage()
-        Dim msg As String = "DAT-Server: " & vbCrLf & "    '" & getValue() & "'" & vbCrLf & "ist nicht erreichbar!"
+        Dim msg As String = "DAT-Server: " & vbCrLf & "    '" & getServerUrl() & "'" & vbCrLf & "ist nicht erreichbar!"
         Dim msg1 As String
         ' Any error while collecting proxy details, such as a server value that is not an absolute
         ' URI, is swallowed. The box is still shown, possibly with only part of the proxy text.
@@ -390,13 +388,13 @@ Public Class ServerCommunicationException
                     proxy = System.Net.WebRequest.GetSystemWebProxy
                     ' When no proxy applies, GetProxy returns the destination URI itself, so the
                     ' line then shows the server address.
-                    uri = proxy.GetProxy(New Uri(getValue()))
-                    msg1 &= vbCrLf & vbTab & "Server[:Port] (System): '" & uri.AbsoluteUri.ToString() & "'"
+                    uri = proxy.GetProxy(New Uri(getServerUrl()))
+                    msg1 &= vbCrLf & vbTab & "Server[:Port] (System): '" & uri.AbsoluteUri & "'"
                     ' DefaultWebProxy can be Nothing; the error is then caught and the rest of the
                     ' proxy text is dropped.
                     proxy = System.Net.WebRequest.DefaultWebProxy
-                    uri = proxy.GetProxy(New Uri(getValue()))
-                    msg1 &= vbCrLf & vbTab & "Server[:Port] (Default): '" & uri.AbsoluteUri.ToString() & "'"
+                    uri = proxy.GetProxy(New Uri(getServerUrl()))
+                    msg1 &= vbCrLf & vbTab & "Server[:Port] (Default): '" & uri.AbsoluteUri & "'"
                     msg1 &= vbCrLf & vbTab & "Server[:Port] (IE): '" & Util.getProxyServerAndPort() & "'"
                 Case DorsarioSettings.ProxyConfigType.MANUAL
                     msg1 = "Manuelle Proxy-Server-Konfiguration:"
@@ -519,11 +517,11 @@ Public Class BradalinDirectoryNotFoundException
     End Function
 
     ''' <summary>
-    ''' uValue names the kind of directory shown before "nicht gefunden"; GetBaseException returns
+    ''' uDirectoryKind names the kind of directory shown before "nicht gefunden"; GetBaseException returns
     ''' this instance.
     ''' </summary>
-    Public Sub showMessage(uValue As String)
-        Dim msg As String = uValue & " nicht gefunden:" & vbCrLf & "    " & getDirectory() & vbCrLf & vbCrLf & Me.GetBaseException.ToString
+    Public Sub showMessage(uDirectoryKind As String)
+        Dim msg As String = uDirectoryKind & " nicht gefunden:" & vbCrLf & "    " & getDirectory() & vbCrLf & vbCrLf & Me.GetBaseException.ToString
         MsgBox(msg, MsgBoxStyle.Critical, "Fehler")
     End Sub
 

@@ -8,10 +8,10 @@ Namespace utility
     Public Class ApplicationSettings
 
         ''' <summary>
-        ''' Keys are the UPDATETYPE constants, which are the values that get stored. Values are the
+        ''' Keys are the UPDATETYPE* constants, which are the values that get stored. Values are the
         ''' localized texts shown in the combobox.
         ''' </summary>
-        Private UPDATETYPE As Dictionary(Of String, String)
+        Private mUpdateTypeTexts As Dictionary(Of String, String)
 
         Public Const UPDATETYPEDAILY As String = "daily"
         Public Const UPDATETYPEWEEKLY As String = "weekly"
@@ -37,21 +37,21 @@ Namespace utility
 
 
             ' -- set combobox for update type
-            UPDATETYPE = New Dictionary(Of String, String)
+            mUpdateTypeTexts = New Dictionary(Of String, String)
             ' Add throws on a repeated key, so the five constants must stay distinct.
-            UPDATETYPE.Add(UPDATETYPEDAILY, My.Resources.BradalinResource.updateType_daily)
-            UPDATETYPE.Add(UPDATETYPEWEEKLY, My.Resources.BradalinResource.updateType_weekly)
-            UPDATETYPE.Add(UPDATETYPEAPPLICATIONSTART, My.Resources.BradalinResource.updateType_applicationStart)
-            UPDATETYPE.Add(UPDATETYPEAPPLICATIONEXIT, My.Resources.BradalinResource.updateType_applicationExit)
-            UPDATETYPE.Add(UPDATETYPEMANUAL, My.Resources.BradalinResource.updateType_manual)
+            mUpdateTypeTexts.Add(UPDATETYPEDAILY, My.Resources.BradalinResource.updateType_daily)
+            mUpdateTypeTexts.Add(UPDATETYPEWEEKLY, My.Resources.BradalinResource.updateType_weekly)
+            mUpdateTypeTexts.Add(UPDATETYPEAPPLICATIONSTART, My.Resources.BradalinResource.updateType_applicationStart)
+            mUpdateTypeTexts.Add(UPDATETYPEAPPLICATIONEXIT, My.Resources.BradalinResource.updateType_applicationExit)
+            mUpdateTypeTexts.Add(UPDATETYPEMANUAL, My.Resources.BradalinResource.updateType_manual)
         End Sub
 
         ''' <summary>
         ''' Returns the field itself, so a caller that edits the dictionary changes it for every
         ''' later caller.
         ''' </summary>
-        Public Function getUpdateType()
-            Return UPDATETYPE
+        Public Function getUpdateTypes()
+            Return mUpdateTypeTexts
         End Function
 
         Public Function getUpdateTypeDaily()
@@ -85,7 +85,7 @@ Namespace utility
 
         Protected Friend Function getUser() As String
             ' Lower-cased so that comparisons with the user name do not depend on letter case.
-            Return Windows.Forms.SystemInformation.UserName.ToString.ToLower
+            Return Windows.Forms.SystemInformation.UserName.ToLower
         End Function
 
         Public Function getProgramDir() As String

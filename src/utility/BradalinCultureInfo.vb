@@ -19,7 +19,7 @@ Public Class BradalinCultureInfo
     ''' A list control shows the readable display name, not the culture code.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Return _culture.DisplayName.ToString
+        Return _culture.DisplayName
     End Function
 
     Public Function getCulture() As CultureInfo

@@ -57,7 +57,7 @@ Public Class DeltaUpdateFile
     ''' <summary>
     ''' Only reports the copy flag. It does not copy anything.
     ''' </summary>
-    Public Function copyFile() As Boolean
+    Public Function isToBeCopied() As Boolean
         Return _copy
     End Function
 End Class

@@ -1,6 +1,6 @@
 Namespace utility
 Public Class ProcessHandling
-    Private Shared acroReader As ArrayList = New ArrayList()
+    Private Shared acrobatReaderProcessNames As ArrayList = New ArrayList()
 
     ''' <summary>
     ''' Returns True once any AcroRd32 or AcroRd64 process exists. GetProcessesByName expects names
@@ -10,18 +10,17 @@ Public Class ProcessHandling
         Dim isRunning As Boolean = False
 
         ' The names are added once, on the first check.
-        If acroReader.Count = 0 Then
-            acroReader.Add("AcroRd32")
-            acroReader.Add("AcroRd64")
+        If acrobatReaderProcessNames.Count = 0 Then
+            acrobatReaderProcessNames.Add("AcroRd32")
+            acrobatReaderProcessNames.Add("AcroRd64")
         End If
 
-        For Each app In acroReader
+        For Each app In acrobatReaderProcessNames
             Dim runningApps As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName(app)
             Dim procEnumerator As System.Collections.IEnumerator = runningApps.GetEnumerator
 
             ' Only existence matters, so the first match ends the search.
             While procEnumerator.MoveNext()
-                Dim acrobat As System.Diagnostics.Process = procEnumerator.Current
                 isRunning = True
                 Exit While
             End While

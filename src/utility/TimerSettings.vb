@@ -61,7 +61,7 @@ Public Class TimerSettings
 	''' <summary>
 	''' The VIN request of the client service: the server answers with the vehicle and its VIN data.
 	''' </summary>
-	Public Function GetVehicleDataforVIN(ByVal uRequest As getBradalinBasicVehicleIdentificationDataRequestType) As getVehicleDataResponseType
+	Public Function GetVehicleDataForVIN(ByVal uRequest As getBradalinBasicVehicleIdentificationDataRequestType) As getVehicleDataResponseType
 		Dim lRequest As New getVehicleDataRequestType
 		lRequest.clientData = mSettingsManager.getClientDataForServerRequest()
 		If uRequest.clientLanguage <> "" Then lRequest.clientData.clientIsoLangCode = uRequest.clientLanguage
@@ -85,7 +85,7 @@ Public Class TimerSettings
 	''' type. The main window calls this on each of its initialisations, so the check is restarted,
 	''' never doubled.
 	''' </summary>
-	Public Shared Sub timerSettings(ByVal uSettingsManager As SettingsManager, ByVal uApplicationSettings As ApplicationSettings, ByVal uMainForm As BradalinMainForm)
+	Public Shared Sub initialize(ByVal uSettingsManager As SettingsManager, ByVal uApplicationSettings As ApplicationSettings, ByVal uMainForm As BradalinMainForm)
 		mSettingsManager = uSettingsManager
 		mApplicationSettings = uApplicationSettings
 		mMainForm = uMainForm
@@ -183,7 +183,7 @@ Public Class TimerSettings
 				setProgress(i + 1, lFileList.Length)
 			Next
 		Catch ex As exceptions.ServerErrorException
-			Util.writeToLog(Util.logMessageAction.FAILURE, "server error " & ex.getValue())
+			Util.writeToLog(Util.logMessageAction.FAILURE, "server error " & ex.getServerAction())
 			If Not uQuiet Then ex.showMessage()
 			Return updateFailed(uSettingsManager)
 		Catch ex As exceptions.EmptyServerResponseException
@@ -215,9 +215,9 @@ Public Class TimerSettings
 		For Each lEntry As KeyValuePair(Of DeltaUpdateFile, FileTypeDowloadStatus) In lFiles
 			Dim lFile As DeltaUpdateFile = lEntry.Key
 			Dim lFileType As String = lEntry.Value.getFileType()
-			If lFile.hasError() Or Not lFile.copyFile() Then
+			If lFile.hasError() Or Not lFile.isToBeCopied() Then
 				lEntry.Value.increaseFail()
-			ElseIf lFileType = "pdf" AndAlso File.Exists(lFile.getTargetFileName()) AndAlso (lReaderRunning OrElse Util.ISFileLockedForWriting(lFile.getTargetFileName())) Then
+			ElseIf lFileType = "pdf" AndAlso File.Exists(lFile.getTargetFileName()) AndAlso (lReaderRunning OrElse Util.IsFileLockedForWriting(lFile.getTargetFileName())) Then
 				Util.writeToLog(Util.logMessageAction.LOG, "skipped (in use): '" & lFile.getTargetFileName() & "'")
 				lEntry.Value.increaseSkip()
 			ElseIf replaceFile(lFile, uQuiet) Then

@@ -6,7 +6,6 @@ Imports System.Diagnostics
 Imports System.IO
 Imports System.Security.Permissions
 Imports System.Management
-Imports dorsario.dorsario.clients.updateserver
 
 Namespace utility
     ''' <summary>
@@ -83,29 +82,29 @@ Namespace utility
         ''' shows a message and returns; any other Win32 failure is rethrown.
         ''' </summary>
         Public Shared Sub OpenPdfFile(ByVal uFileTypeInfo As String, _
-                                      ByVal uPdfFileame As String, _
+                                      ByVal uPdfFilename As String, _
                                       Optional ByRef fuelCategoryValue As Integer = 0, _
                                       Optional ByRef warningText As String = Nothing, _
                                       Optional ByRef pdfPwd As String = Nothing, _
                                       Optional ByRef vehicleList As ArrayList = Nothing, _
                                       Optional ByRef rescueCardText As String = Nothing, _
-                                      Optional ByRef lisencePlateNumber As String = Nothing, _
+                                      Optional ByRef licencePlateNumber As String = Nothing, _
                                       Optional ByRef vehicleLabelsList As ArrayList = Nothing, _
                                       Optional ByRef additionalTextDe As String = Nothing, _
                                       Optional ByRef additionalTextEn As String = Nothing)
             Try
-                If Not System.IO.File.Exists(uPdfFileame) Then
-                    Throw New Exceptions.BradalinFileNotFoundException(uPdfFileame)
+                If Not System.IO.File.Exists(uPdfFilename) Then
+                    Throw New Exceptions.BradalinFileNotFoundException(uPdfFilename)
                 End If
-                openWithDesktop(uPdfFileame)
+                openWithDesktop(uPdfFilename)
                 ' Logged only after the file was handed to the desktop without an exception.
-                writeToLog(logMessageAction.OPENPDF, "'" & uPdfFileame & "'")
+                writeToLog(logMessageAction.OPENPDF, "'" & uPdfFilename & "'")
             Catch ex As Exceptions.BradalinFileNotFoundException
                 ex.showMessage(MsgBoxStyle.Exclamation, False)
             Catch e As System.ComponentModel.Win32Exception
                 If e.NativeErrorCode = Util.ERROR_NO_ASSOCIATION Then
 
-                    MsgBox("Die Datei" + vbCrLf + "    " + uPdfFileame + vbCrLf + "konnte nicht geöffnet werden." + vbCrLf + vbCrLf + "Es wurde keine Anwendung zum Öffnen der PDF-Dateien gefunden.", MsgBoxStyle.Critical, "Fehlende Anwendung zur PDF-Anzeige")
+                    MsgBox("Die Datei" + vbCrLf + "    " + uPdfFilename + vbCrLf + "konnte nicht geöffnet werden." + vbCrLf + vbCrLf + "Es wurde keine Anwendung zum Öffnen der PDF-Dateien gefunden.", MsgBoxStyle.Critical, "Fehlende Anwendung zur PDF-Anzeige")
                 Else
                     Throw e
                 End If
@@ -191,7 +190,7 @@ Namespace utility
 
             ' Only the top-level call can prompt, because recursive calls pass bQuiet True.
             If Directory.Exists(Dest) AndAlso Not bQuiet Then
-                If MessageBox.Show("directory " + Dest + " already exists." + Chr(13) + Chr(10) + "If you continue, any files with the same name will be overwritten", "Continue?", MessageBoxButtons.OKCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Cancel Then
+                If MessageBox.Show("directory " + Dest + " already exists." + vbCrLf + "If you continue, any files with the same name will be overwritten", "Continue?", MessageBoxButtons.OKCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Cancel Then
                     Return False
                 End If
             End If
@@ -240,7 +239,7 @@ Namespace utility
         ''' Any failure to open the file exclusively for writing counts as locked, including a
         ''' missing file or denied access.
         ''' </summary>
-        Public Shared Function ISFileLockedForWriting(ByVal filePath As String) As Boolean
+        Public Shared Function IsFileLockedForWriting(ByVal filePath As String) As Boolean
             Dim res As Boolean = False
 
             Try
@@ -415,7 +414,7 @@ Namespace utility
         ''' </summary>
         Friend Shared Function getPdfFileList(ByVal uRescueCardFolder As String, _
                                               ByVal uPdfFileMidfix As String) As List(Of Entities.pdfFile)
-            Dim fuellzangeFile As Entities.pdfFile
+            Dim lPdfFile As Entities.pdfFile
             Dim resultFileList As New List(Of Entities.pdfFile)
 
             ' A missing folder throws instead of yielding an empty list.
@@ -435,11 +434,11 @@ Namespace utility
             For Each fileInfo As System.IO.FileInfo In fileInfoList
                 ' Every match is at least four characters long (".pdf"), so taking the first two
                 ' cannot run past the name.
-                fuellzangeFile = New Entities.pdfFile(fileInfo.Name.Substring(0, 2), _
+                lPdfFile = New Entities.pdfFile(fileInfo.Name.Substring(0, 2), _
                                                       fileInfo.FullName)
                 ' Duplicates are skipped as judged by pdfFile's equality.
-                If Not resultFileList.Contains(fuellzangeFile) Then
-                    resultFileList.Add(fuellzangeFile)
+                If Not resultFileList.Contains(lPdfFile) Then
+                    resultFileList.Add(lPdfFile)
                 End If
             Next
             Return resultFileList
