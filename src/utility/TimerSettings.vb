@@ -146,8 +146,8 @@ Public Class TimerSettings
 	Private Shared Function runUpdate(ByVal uSettingsManager As SettingsManager, ByVal uShowResult As Boolean, ByVal uUseLastSuccessfulUpdateDate As Boolean, ByVal uQuiet As Boolean) As Boolean
 		Dim lAdapter As DorsarioAdapterService = Nothing
 		Dim lUpdateStart As String = Format(Now, LASTUPDATEFORMAT)
-		Dim lStatusList As New Dictionary(Of String, FileTypeDowloadStatus)
-		Dim lFiles As New List(Of KeyValuePair(Of DeltaUpdateFile, FileTypeDowloadStatus))
+		Dim lStatusList As New Dictionary(Of String, FileTypeDownloadStatus)
+		Dim lFiles As New List(Of KeyValuePair(Of DeltaUpdateFile, FileTypeDownloadStatus))
 
 		' -- Dateiliste holen und alle Dateien ins Update-Verzeichnis laden; data/ bleibt unberührt.
 		Try
@@ -170,13 +170,13 @@ Public Class TimerSettings
 			Dim lFileList() As basicFileListType = If(lResponse.fileList, New basicFileListType() {})
 
 			For Each lFileType As String In FILETYPES
-				lStatusList.Add(lFileType, New FileTypeDowloadStatus(lFileType, lFileList.Count(Function(f) f.fileType = lFileType)))
+				lStatusList.Add(lFileType, New FileTypeDownloadStatus(lFileType, lFileList.Count(Function(f) f.fileType = lFileType)))
 			Next
 
 			setProgress(0, lFileList.Length)
 			For i As Integer = 0 To lFileList.Length - 1
 				If lStatusList.ContainsKey(lFileList(i).fileType) Then
-					lFiles.Add(New KeyValuePair(Of DeltaUpdateFile, FileTypeDowloadStatus)(downloadFile(lAdapter, lRequest.clientData, lFileList(i), lUpdateDataDir, lDataDir), lStatusList(lFileList(i).fileType)))
+					lFiles.Add(New KeyValuePair(Of DeltaUpdateFile, FileTypeDownloadStatus)(downloadFile(lAdapter, lRequest.clientData, lFileList(i), lUpdateDataDir, lDataDir), lStatusList(lFileList(i).fileType)))
 				Else
 					Util.writeToLog(Util.logMessageAction.FAILURE, "unknown file type '" & lFileList(i).fileType & "' of '" & lFileList(i).fileName & "'")
 				End If
@@ -212,7 +212,7 @@ Public Class TimerSettings
 		' -- Geladene Dateien in das Datenverzeichnis übernehmen.
 		Dim lReaderRunning As Boolean = ProcessHandling.checkAcrobatReaderProcessIsRunning()
 		Dim lDatabaseReplaced As Boolean = False
-		For Each lEntry As KeyValuePair(Of DeltaUpdateFile, FileTypeDowloadStatus) In lFiles
+		For Each lEntry As KeyValuePair(Of DeltaUpdateFile, FileTypeDownloadStatus) In lFiles
 			Dim lFile As DeltaUpdateFile = lEntry.Key
 			Dim lFileType As String = lEntry.Value.getFileType()
 			If lFile.hasError() Or Not lFile.isToBeCopied() Then
@@ -383,7 +383,7 @@ Public Class TimerSettings
 	''' Shows the counts per file type in FormUpdateResult, in its column order: type, available,
 	''' skipped, failed, downloaded.
 	''' </summary>
-	Private Shared Sub showResult(ByVal uStatusList As Dictionary(Of String, FileTypeDowloadStatus), ByVal uDownloadOK As Boolean)
+	Private Shared Sub showResult(ByVal uStatusList As Dictionary(Of String, FileTypeDownloadStatus), ByVal uDownloadOK As Boolean)
 		Dim lTable As New DataTable
 		lTable.Columns.Add("type", GetType(String))
 		lTable.Columns.Add("available", GetType(Integer))
@@ -391,7 +391,7 @@ Public Class TimerSettings
 		lTable.Columns.Add("failed", GetType(Integer))
 		lTable.Columns.Add("downloaded", GetType(Integer))
 		For Each lFileType As String In FILETYPES
-			Dim lStatus As FileTypeDowloadStatus = uStatusList(lFileType)
+			Dim lStatus As FileTypeDownloadStatus = uStatusList(lFileType)
 			lTable.Rows.Add(lStatus.getFileType(), lStatus.getFileCount(), lStatus.getSkipCount(), lStatus.getFailCount(), lStatus.getOkCount())
 		Next
 		Using lForm As New FormUpdateResult(lTable, uDownloadOK)

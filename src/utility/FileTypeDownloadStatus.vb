@@ -3,7 +3,7 @@ Namespace utility
 ''' Counts download outcomes for one file type. The ok, skip and fail counters start at zero and
 ''' only increase.
 ''' </summary>
-Public Class FileTypeDowloadStatus
+Public Class FileTypeDownloadStatus
     Private _fileType As String
     Private _fileCount As Integer
     Private _skipCount As Integer
