@@ -9,9 +9,9 @@ Public Class FormDatCustomerCare
     End Sub
 
     ''' <summary>
-    ''' This handles Click despite its name, so any click on the text opens a new support mail.
+    ''' Any click on the text opens a new support mail.
     ''' </summary>
-    Private Sub rtCustomerCare_TextChanged(sender As Object, e As EventArgs) Handles rtCustomerCare.Click
+    Private Sub rtCustomerCare_Click(sender As Object, e As EventArgs) Handles rtCustomerCare.Click
         utility.Util.openWithDesktop("mailto:support@helpdesk.example")
     End Sub
 End Class

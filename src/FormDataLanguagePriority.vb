@@ -17,11 +17,11 @@ Friend Class FormDataLanguagePriority
 
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         Dim tList As New List(Of String)
         ' With no saved order the items are dataLanguage, else strings; a mismatched loop type
         ' throws.
@@ -42,11 +42,11 @@ Friend Class FormDataLanguagePriority
 
     Private Sub MoveItemUp(sender As Object, e As EventArgs) Handles btnUp.Click
         If Me.lbDataPriority.SelectedIndex > 0 Then
-            Dim ctr As Integer = Me.lbDataPriority.SelectedIndex - 1
+            Dim lTargetIndex As Integer = Me.lbDataPriority.SelectedIndex - 1
             ' From 3: the copy goes to 2, the original shifts to 4 and is removed.
-            Me.lbDataPriority.Items.Insert(ctr, Me.lbDataPriority.SelectedItem)
-            Me.lbDataPriority.Items.RemoveAt(ctr + 2)
-            Me.lbDataPriority.SelectedIndex = ctr
+            Me.lbDataPriority.Items.Insert(lTargetIndex, Me.lbDataPriority.SelectedItem)
+            Me.lbDataPriority.Items.RemoveAt(lTargetIndex + 2)
+            Me.lbDataPriority.SelectedIndex = lTargetIndex
         End If
     End Sub
 
@@ -55,10 +55,10 @@ Friend Class FormDataLanguagePriority
             If Me.lbDataPriority.SelectedIndex < Me.lbDataPriority.Items.Count - 1 Then
                 ' From 1: the copy goes to 3, the original at 1 is removed, and the copy ends at
                 ' 2.
-                Dim ctr As Integer = Me.lbDataPriority.SelectedIndex + 2
-                Me.lbDataPriority.Items.Insert(ctr, Me.lbDataPriority.SelectedItem)
+                Dim lInsertIndex As Integer = Me.lbDataPriority.SelectedIndex + 2
+                Me.lbDataPriority.Items.Insert(lInsertIndex, Me.lbDataPriority.SelectedItem)
                 Me.lbDataPriority.Items.RemoveAt(Me.lbDataPriority.SelectedIndex)
-                Me.lbDataPriority.SelectedIndex = ctr - 1
+                Me.lbDataPriority.SelectedIndex = lInsertIndex - 1
             End If
         End If
     End Sub

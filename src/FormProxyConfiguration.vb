@@ -34,42 +34,42 @@ Public Class FormProxyConfiguration
     ''' Each value is read in its own Try, so one missing or failing entry leaves that control at
     ''' its designer default and the rest still load. Only a password failure is reported.
     ''' </summary>
-    Private Sub FormSettingsProxyConfiguration_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormProxyConfiguration_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'get data
-        Dim mUserConfiguration As DorsarioSettings.UserConfiguration = mSettingsManager.getUserConfiguration
-        Dim mProxyConfiguration As DorsarioSettings.ProxyConfiguration = mUserConfiguration.proxyConfiguration
+        Dim lUserConfiguration As DorsarioSettings.UserConfiguration = mSettingsManager.getUserConfiguration
+        Dim lProxyConfiguration As DorsarioSettings.ProxyConfiguration = lUserConfiguration.proxyConfiguration
 
         Try
-            tbProxyServer.Text = mProxyConfiguration.proxyServer
+            tbProxyServer.Text = lProxyConfiguration.proxyServer
         Catch ex As Exception
         End Try
         Try
-            tbProxyServerPort.Text = mProxyConfiguration.proxyServerPort
+            tbProxyServerPort.Text = lProxyConfiguration.proxyServerPort
         Catch ex As Exception
         End Try
         Try
             ' If the stored type matches none of the three, no credential option is checked.
-            If mProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.NONE Then rbCredentialsNone.Checked = True
-            If mProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.SYSTEM Then rbCredentialsSystem.Checked = True
-            If mProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.MANUAL Then rbCredentialsManual.Checked = True
+            If lProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.NONE Then rbCredentialsNone.Checked = True
+            If lProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.SYSTEM Then rbCredentialsSystem.Checked = True
+            If lProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.MANUAL Then rbCredentialsManual.Checked = True
         Catch ex As Exception
         End Try
         Try
-            tbProxyUser.Text = mProxyConfiguration.proxyUserAuthentication.proxyUser
+            tbProxyUser.Text = lProxyConfiguration.proxyUserAuthentication.proxyUser
         Catch ex As Exception
 
         End Try
         Try
-            tbProxyPassword.Text = mSettingsManager.getProxyPassword(mProxyConfiguration.proxyUserAuthentication.proxyPassword)
+            tbProxyPassword.Text = mSettingsManager.getProxyPassword(lProxyConfiguration.proxyUserAuthentication.proxyPassword)
         Catch ex As Exception
             MsgBox("exception")
         End Try
         ' The proxy type is set last, so its CheckedChanged recomputes the enabled state with the
         ' credential option already loaded.
         Try
-            If mProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.NONE Then rbNoProxy.Checked = True
-            If mProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.SYSTEM Then rbSystemProxy.Checked = True
-            If mProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.MANUAL Then rbManualProxy.Checked = True
+            If lProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.NONE Then rbNoProxy.Checked = True
+            If lProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.SYSTEM Then rbSystemProxy.Checked = True
+            If lProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.MANUAL Then rbManualProxy.Checked = True
         Catch ex As Exception
         End Try
     End Sub
@@ -78,7 +78,7 @@ Public Class FormProxyConfiguration
     ''' Shared by all six options and recomputes every control from scratch, so the order in which
     ''' the events arrive does not matter.
     ''' </summary>
-    Private Sub rbProxyType0_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbNoProxy.CheckedChanged, rbSystemProxy.CheckedChanged, rbManualProxy.CheckedChanged, rbCredentialsManual.CheckedChanged, rbCredentialsNone.CheckedChanged, rbCredentialsSystem.CheckedChanged
+    Private Sub proxyOption_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbNoProxy.CheckedChanged, rbSystemProxy.CheckedChanged, rbManualProxy.CheckedChanged, rbCredentialsManual.CheckedChanged, rbCredentialsNone.CheckedChanged, rbCredentialsSystem.CheckedChanged
         Me.labelProxyServer.Enabled = rbManualProxy.Checked
         Me.tbProxyServer.Enabled = rbManualProxy.Checked
         Me.labelProxyPort.Enabled = rbManualProxy.Checked
@@ -106,32 +106,32 @@ Public Class FormProxyConfiguration
     ''' </summary>
     Private Sub btOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btOK.Click
         'get data
-        Dim mUserConfiguration As DorsarioSettings.UserConfiguration = mSettingsManager.getUserConfiguration
-        Dim mProxyConfiguration As DorsarioSettings.ProxyConfiguration = mUserConfiguration.proxyConfiguration
+        Dim lUserConfiguration As DorsarioSettings.UserConfiguration = mSettingsManager.getUserConfiguration
+        Dim lProxyConfiguration As DorsarioSettings.ProxyConfiguration = lUserConfiguration.proxyConfiguration
 
         ' If no option is checked, the stored type keeps its previous value. Server, port and user
         ' are saved even when unused, so they survive switching away and back.
-        If rbNoProxy.Checked = True Then mProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.NONE
-        If rbSystemProxy.Checked = True Then mProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.SYSTEM
-        If rbManualProxy.Checked = True Then mProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.MANUAL
-        mProxyConfiguration.proxyServer = tbProxyServer.Text
-        mProxyConfiguration.proxyServerPort = tbProxyServerPort.Text
-        If rbCredentialsNone.Checked = True Then mProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.NONE
-        If rbCredentialsSystem.Checked = True Then mProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.SYSTEM
-        If rbCredentialsManual.Checked = True Then mProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.MANUAL
-        mProxyConfiguration.proxyUserAuthentication.proxyUser = tbProxyUser.Text
+        If rbNoProxy.Checked = True Then lProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.NONE
+        If rbSystemProxy.Checked = True Then lProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.SYSTEM
+        If rbManualProxy.Checked = True Then lProxyConfiguration.configType = DorsarioSettings.ProxyConfigType.MANUAL
+        lProxyConfiguration.proxyServer = tbProxyServer.Text
+        lProxyConfiguration.proxyServerPort = tbProxyServerPort.Text
+        If rbCredentialsNone.Checked = True Then lProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.NONE
+        If rbCredentialsSystem.Checked = True Then lProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.SYSTEM
+        If rbCredentialsManual.Checked = True Then lProxyConfiguration.proxyUserAuthentication.proxyUserAuthenticationType = DorsarioSettings.ProxyCredentialType.MANUAL
+        lProxyConfiguration.proxyUserAuthentication.proxyUser = tbProxyUser.Text
 
         ' An empty password is stored as an empty string. Any other value is stored only in
         ' encrypted form.
         If tbProxyPassword.Text = "" Then
-            mProxyConfiguration.proxyUserAuthentication.proxyPassword = ""
+            lProxyConfiguration.proxyUserAuthentication.proxyPassword = ""
         Else
-            mProxyConfiguration.proxyUserAuthentication.proxyPassword = PropertyProtector.Encrypt(tbProxyPassword.Text, PropertyProtector.PropertyType.ProxyPassword)
+            lProxyConfiguration.proxyUserAuthentication.proxyPassword = PropertyProtector.Encrypt(tbProxyPassword.Text, PropertyProtector.PropertyType.ProxyPassword)
         End If
-        mUserConfiguration.proxyConfiguration = mProxyConfiguration
+        lUserConfiguration.proxyConfiguration = lProxyConfiguration
 
         'update settings manager object
-        mSettingsManager.addOrReplaceUserConfiguration(mUserConfiguration)
+        mSettingsManager.addOrReplaceUserConfiguration(lUserConfiguration)
 
         'create a new WebServiceAdapter object with changed proxy configuration
         mSettingsManager.getWebServiceAdapter(True)

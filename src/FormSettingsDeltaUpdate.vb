@@ -7,7 +7,7 @@ Public Class FormSettingsDeltaUpdate
     ''' Must be set before the form loads, because Load fills the update type list from it.
     ''' </summary>
     Public mApplicationSettings As dorsario.utility.ApplicationSettings
-    Private mDictionary As Dictionary(Of String, String)
+    Private mUpdateTypes As Dictionary(Of String, String)
     ''' <summary>
     ''' Stays True while Load fills and preselects the combo boxes, so the SelectedIndexChanged
     ''' handler does nothing until Load ends.
@@ -35,11 +35,10 @@ Public Class FormSettingsDeltaUpdate
         ' Data Binding
         '=======================================================================================================
         ' Update type combobox fuellen
-        mDictionary = New Dictionary(Of String, String)
         ' Keys are the stored update types ("daily", "weekly" and the empty key for none); values
         ' are the display texts.
-        mDictionary = CType(mApplicationSettings.getUpdateTypes(), Dictionary(Of String, String))
-        Me.cbUpdateType.DataSource = New System.Windows.Forms.BindingSource(mDictionary, Nothing)
+        mUpdateTypes = CType(mApplicationSettings.getUpdateTypes(), Dictionary(Of String, String))
+        Me.cbUpdateType.DataSource = New System.Windows.Forms.BindingSource(mUpdateTypes, Nothing)
         Me.cbUpdateType.DisplayMember = "Value"
         Me.cbUpdateType.ValueMember = "Key"
         '=======================================================================================================
@@ -54,7 +53,7 @@ Public Class FormSettingsDeltaUpdate
         For i = 0 To 6
             ' Entries run Monday to Sunday, so list index i stands for stored weekday i + 1
             ' (Monday is index 0 and is saved as "1").
-            Me.cbUpdateWeekday.Items.Add(New DayOfWeek(i + 1, WeekdayName(i + 1, False, FirstDayOfWeek.Monday)))
+            Me.cbUpdateWeekday.Items.Add(New WeekdayItem(i + 1, WeekdayName(i + 1, False, FirstDayOfWeek.Monday)))
         Next
         '=======================================================================================================
         ' DateTime-Picker festlegen
@@ -74,7 +73,7 @@ Public Class FormSettingsDeltaUpdate
         If updateType = "" Then
         Else
             Me.cbUpdateType.SelectedValue = updateType
-            If Me.cbUpdateType.SelectedItem.Key = "daily" Or Me.cbUpdateType.SelectedItem.Key = "weekly" Then
+            If Me.cbUpdateType.SelectedItem.Key = utility.ApplicationSettings.UPDATETYPEDAILY Or Me.cbUpdateType.SelectedItem.Key = utility.ApplicationSettings.UPDATETYPEWEEKLY Then
                 ' Update time
                 Dim dtText As String = mSettingsManager.getSettings().clientSettings.updateTime.Trim()
                 If dtText = "" Then
@@ -122,13 +121,13 @@ Public Class FormSettingsDeltaUpdate
         '=======================================================================================================
         If Me.cbUpdateType IsNot Nothing And Not Me.cbUpdateType.SelectedItem.Key = "" Then
             ' If update type is daily or weekly, then the time is importent.
-            If Me.cbUpdateType.SelectedItem.Key = "daily" Or Me.cbUpdateType.SelectedItem.Key = "weekly" Then
+            If Me.cbUpdateType.SelectedItem.Key = utility.ApplicationSettings.UPDATETYPEDAILY Or Me.cbUpdateType.SelectedItem.Key = utility.ApplicationSettings.UPDATETYPEWEEKLY Then
                 ' Daily and weekly need a time; only weekly also needs a weekday. When the key is
                 ' empty, the enabled states are left as they are.
                 Me.dtUpdateTime.Enabled = True
                 Me.labelUpdateTime.Enabled = True
                 ' only if type is weekly, a weekday is importent
-                If Me.cbUpdateType.SelectedItem.Key = "weekly" Then
+                If Me.cbUpdateType.SelectedItem.Key = utility.ApplicationSettings.UPDATETYPEWEEKLY Then
                     Me.cbUpdateWeekday.Enabled = True
                     Me.labelUpdateWeekday.Enabled = True
                 Else
@@ -179,11 +178,11 @@ Public Class FormSettingsDeltaUpdate
         ' if update type is "" then none is selected and so there is no setting in the ini file necessary
         If Not Me.cbUpdateType Is Nothing And Not Me.cbUpdateType.SelectedItem.Key = "" Then
             ' If update type is daily or weekly, then the time is importent.
-            If Me.cbUpdateType.SelectedItem.Key = "daily" Or Me.cbUpdateType.SelectedItem.Key = "weekly" Then
+            If Me.cbUpdateType.SelectedItem.Key = utility.ApplicationSettings.UPDATETYPEDAILY Or Me.cbUpdateType.SelectedItem.Key = utility.ApplicationSettings.UPDATETYPEWEEKLY Then
                 ' UpdateTime
                 mSettingsManager.setUpdateTime(Me.dtUpdateTime.Value.ToString("HH:mm"))
                 ' only if type is weekly, a weekday is importent
-                If Me.cbUpdateType.SelectedItem.Key = "weekly" Then
+                If Me.cbUpdateType.SelectedItem.Key = utility.ApplicationSettings.UPDATETYPEWEEKLY Then
                     ' Update weekday; with none picked Monday ("1") is stored, as the scheduler
                     ' reads a missing one.
                     mSettingsManager.setUpdateWeekday(CStr(Math.Max(Me.cbUpdateWeekday.SelectedIndex, 0) + 1))
@@ -197,10 +196,10 @@ Public Class FormSettingsDeltaUpdate
 
 
     ''' <summary>
-    ''' Item type for the weekday combo box. Inside this form its name hides System.DayOfWeek. The
+    ''' Item type for the weekday combo box. The
     ''' saved weekday comes from the list index, not from _day.
     ''' </summary>
-    Private Class DayOfWeek
+    Private Class WeekdayItem
         Private _day As Integer
         Private _text As String
         Public Sub New(ByVal uDay As Integer, ByVal uText As String)

@@ -11,12 +11,12 @@ Public Class FormWebRequestResult
         Private _messageCode As String
         Private _message As String
 
-        Public Sub New(ByVal eResponseStatus As statusType)
+        Public Sub New(ByVal uStatusDetail As statusType)
 
-            _severityCode = CStr(CInt(eResponseStatus.severityCode))
-            _severityText = eResponseStatus.severityText
-            _messageCode = CStr(eResponseStatus.messageCode)
-            _message = eResponseStatus.Value
+            _severityCode = CStr(uStatusDetail.severityCode)
+            _severityText = uStatusDetail.severityText
+            _messageCode = CStr(uStatusDetail.messageCode)
+            _message = uStatusDetail.Value
             Debug.Print("")
         End Sub
 
@@ -44,19 +44,17 @@ Public Class FormWebRequestResult
     End Sub
 
 
-    Private Sub FormResult_load() Handles Me.Load
+    Private Sub FormWebRequestResult_Load() Handles Me.Load
         Me.Text = mTitle
         severityText.Text = mResponseStatus.status.severityText
         messageCode.Text = CStr(mResponseStatus.status.messageCode)
         message.Text = mResponseStatus.status.Value
 
         Dim i As Integer
-        Dim responseDetail As FormWebRequestResult.MessageDetail
         ' statusDetail must be set. An empty array leaves the list empty. Items are stored as
         ' strings so drawing and copying use the same text.
         For i = 0 To mResponseStatus.statusDetail.Length - 1
-            responseDetail = New FormWebRequestResult.MessageDetail(mResponseStatus.statusDetail(i))
-            StatusDetailList.Items.Add(responseDetail.toString)
+            StatusDetailList.Items.Add(New FormWebRequestResult.MessageDetail(mResponseStatus.statusDetail(i)).toString)
         Next
     End Sub
 
@@ -66,14 +64,14 @@ Public Class FormWebRequestResult
     ''' </summary>
     Private Sub StatusDetailList_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles StatusDetailList.KeyDown
         If e.Control AndAlso e.KeyCode = Keys.C Then
-            Dim uText = New System.Text.StringBuilder()
+            Dim lText = New System.Text.StringBuilder()
 
             For Each item In StatusDetailList.SelectedItems
-                uText.AppendLine(item.ToString())
+                lText.AppendLine(item.ToString())
             Next
 
-            If uText.Length > 0 Then
-                Clipboard.SetText(uText.ToString())
+            If lText.Length > 0 Then
+                Clipboard.SetText(lText.ToString())
             End If
         End If
     End Sub
@@ -103,7 +101,7 @@ Public Class FormWebRequestResult
     ''' <summary>
     ''' btOK is also the CancelButton, so Esc closes the form too.
     ''' </summary>
-    Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btOK.Click
+    Private Sub btOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btOK.Click
         Me.Close()
     End Sub
 

@@ -27,8 +27,8 @@ Partial Class KbaCustomerSettingsForm
         Me.settings_datCustomer_buttonOK = New System.Windows.Forms.Button()
         Me.datCustomerNumber_datNumber = New System.Windows.Forms.TextBox()
         Me.datCustomer_datNumber_label = New System.Windows.Forms.Label()
-        Me.datCustomer_activationKey_label = New System.Windows.Forms.Label()
-        Me.TextBox6 = New System.Windows.Forms.TextBox()
+        Me.labelKbaPassword = New System.Windows.Forms.Label()
+        Me.tbKbaPassword = New System.Windows.Forms.TextBox()
         Me.SuspendLayout()
         '
         'settings_datCustomer_buttonCancel
@@ -65,30 +65,30 @@ Partial Class KbaCustomerSettingsForm
         Me.datCustomer_datNumber_label.TabIndex = 44
         Me.datCustomer_datNumber_label.Text = "KBA-Kunden-Nummer"
         '
-        'datCustomer_activationKey_label
+        'labelKbaPassword
         '
-        Me.datCustomer_activationKey_label.AutoSize = True
-        Me.datCustomer_activationKey_label.Location = New System.Drawing.Point(29, 51)
-        Me.datCustomer_activationKey_label.Name = "datCustomer_activationKey_label"
-        Me.datCustomer_activationKey_label.Size = New System.Drawing.Size(74, 13)
-        Me.datCustomer_activationKey_label.TabIndex = 62
-        Me.datCustomer_activationKey_label.Text = "KBA-Passwort"
+        Me.labelKbaPassword.AutoSize = True
+        Me.labelKbaPassword.Location = New System.Drawing.Point(29, 51)
+        Me.labelKbaPassword.Name = "labelKbaPassword"
+        Me.labelKbaPassword.Size = New System.Drawing.Size(74, 13)
+        Me.labelKbaPassword.TabIndex = 62
+        Me.labelKbaPassword.Text = "KBA-Passwort"
         '
-        'TextBox6
+        'tbKbaPassword
         '
-        Me.TextBox6.Location = New System.Drawing.Point(177, 48)
-        Me.TextBox6.Name = "TextBox6"
-        Me.TextBox6.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
-        Me.TextBox6.Size = New System.Drawing.Size(148, 20)
-        Me.TextBox6.TabIndex = 68
+        Me.tbKbaPassword.Location = New System.Drawing.Point(177, 48)
+        Me.tbKbaPassword.Name = "tbKbaPassword"
+        Me.tbKbaPassword.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
+        Me.tbKbaPassword.Size = New System.Drawing.Size(148, 20)
+        Me.tbKbaPassword.TabIndex = 68
         '
         'KbaCustomerSettingsForm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(348, 138)
-        Me.Controls.Add(Me.TextBox6)
-        Me.Controls.Add(Me.datCustomer_activationKey_label)
+        Me.Controls.Add(Me.tbKbaPassword)
+        Me.Controls.Add(Me.labelKbaPassword)
         Me.Controls.Add(Me.datCustomerNumber_datNumber)
         Me.Controls.Add(Me.datCustomer_datNumber_label)
         Me.Controls.Add(Me.settings_datCustomer_buttonCancel)
@@ -104,7 +104,7 @@ Partial Class KbaCustomerSettingsForm
     Friend WithEvents settings_datCustomer_buttonOK As System.Windows.Forms.Button
     Friend WithEvents datCustomerNumber_datNumber As System.Windows.Forms.TextBox
     Friend WithEvents datCustomer_datNumber_label As System.Windows.Forms.Label
-    Friend WithEvents datCustomer_activationKey_label As System.Windows.Forms.Label
-    Friend WithEvents TextBox6 As System.Windows.Forms.TextBox
+    Friend WithEvents labelKbaPassword As System.Windows.Forms.Label
+    Friend WithEvents tbKbaPassword As System.Windows.Forms.TextBox
 
 End Class

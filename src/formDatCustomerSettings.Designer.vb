@@ -62,7 +62,7 @@ Partial Class FormDatCustomerSettings
         Me.validateActivationKey = New System.Windows.Forms.ErrorProvider(Me.components)
         Me.datCustomer_salutation_label = New System.Windows.Forms.Label()
         Me.datCustomer_salutation = New System.Windows.Forms.TextBox()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.btShowPrivacyPolicy = New System.Windows.Forms.Button()
         Me.labelAcceptLicense = New System.Windows.Forms.Label()
         Me.datCustomer_username_label = New System.Windows.Forms.Label()
         Me.username = New System.Windows.Forms.TextBox()
@@ -448,15 +448,15 @@ Partial Class FormDatCustomerSettings
         Me.datCustomer_salutation.Name = "datCustomer_salutation"
         Me.datCustomer_salutation.TabStop = False
         '
-        'Button1
+        'btShowPrivacyPolicy
         '
-        resources.ApplyResources(Me.Button1, "Button1")
-        Me.validateActivationKey.SetIconAlignment(Me.Button1, CType(resources.GetObject("Button1.IconAlignment"), System.Windows.Forms.ErrorIconAlignment))
-        Me.validateDatCustomerNumber.SetIconAlignment(Me.Button1, CType(resources.GetObject("Button1.IconAlignment1"), System.Windows.Forms.ErrorIconAlignment))
-        Me.validateActivationKey.SetIconPadding(Me.Button1, CType(resources.GetObject("Button1.IconPadding"), Integer))
-        Me.validateDatCustomerNumber.SetIconPadding(Me.Button1, CType(resources.GetObject("Button1.IconPadding1"), Integer))
-        Me.Button1.Name = "Button1"
-        Me.Button1.UseVisualStyleBackColor = True
+        resources.ApplyResources(Me.btShowPrivacyPolicy, "btShowPrivacyPolicy")
+        Me.validateActivationKey.SetIconAlignment(Me.btShowPrivacyPolicy, CType(resources.GetObject("btShowPrivacyPolicy.IconAlignment"), System.Windows.Forms.ErrorIconAlignment))
+        Me.validateDatCustomerNumber.SetIconAlignment(Me.btShowPrivacyPolicy, CType(resources.GetObject("btShowPrivacyPolicy.IconAlignment1"), System.Windows.Forms.ErrorIconAlignment))
+        Me.validateActivationKey.SetIconPadding(Me.btShowPrivacyPolicy, CType(resources.GetObject("btShowPrivacyPolicy.IconPadding"), Integer))
+        Me.validateDatCustomerNumber.SetIconPadding(Me.btShowPrivacyPolicy, CType(resources.GetObject("btShowPrivacyPolicy.IconPadding1"), Integer))
+        Me.btShowPrivacyPolicy.Name = "btShowPrivacyPolicy"
+        Me.btShowPrivacyPolicy.UseVisualStyleBackColor = True
         '
         'labelAcceptLicense
         '
@@ -538,7 +538,7 @@ Partial Class FormDatCustomerSettings
         Me.Controls.Add(Me.userDomain)
         Me.Controls.Add(Me.datCustomer_username_label)
         Me.Controls.Add(Me.labelAcceptLicense)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.btShowPrivacyPolicy)
         Me.Controls.Add(Me.datCustomer_salutation)
         Me.Controls.Add(Me.datCustomer_salutation_label)
         Me.Controls.Add(Me.Label6)
@@ -623,7 +623,7 @@ Partial Class FormDatCustomerSettings
     Friend WithEvents validateDatCustomerNumber As System.Windows.Forms.ErrorProvider
     Friend WithEvents datCustomer_salutation_label As System.Windows.Forms.Label
     Friend WithEvents datCustomer_salutation As System.Windows.Forms.TextBox
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btShowPrivacyPolicy As System.Windows.Forms.Button
     Friend WithEvents labelAcceptLicense As System.Windows.Forms.Label
     Friend WithEvents username As System.Windows.Forms.TextBox
     Friend WithEvents datCustomer_username_label As System.Windows.Forms.Label

@@ -75,8 +75,7 @@ Public Class FormDatCustomerSettings
 
     End Sub
 
-    Private Sub DatCustomerSettingsForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim applicationSettings As utility.ApplicationSettings = New utility.ApplicationSettings()
+    Private Sub FormDatCustomerSettings_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Load runs after the constructor, so name and domain start locked until the licence box
         ' or the activate button unlocks them.
@@ -331,7 +330,7 @@ Public Class FormDatCustomerSettings
     End Sub
 
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btShowPrivacyPolicy.Click
         ' The privacy policy is a fixed German PDF expected in the data directory.
         Dim pdfFileName As String = System.IO.Path.Combine(mSettingsManager.getDataDir(), "Datenschutzbestimmungen_de.pdf")
         utility.Util.OpenPdfFile("Datenschutzbestimmungen", pdfFileName)

@@ -291,7 +291,7 @@ Public Class ServerTests
 		Dim lDialog As IAsyncResult = Click(Sub() mWindow.Window.menuItemCustomerData.PerformClick())
 		Dim f As dorsario.FormDatCustomerSettings = CType(OpenForm(GetType(dorsario.FormDatCustomerSettings)), dorsario.FormDatCustomerSettings)
 
-		mWindow.OnWindow(Sub() f.Button1.PerformClick())
+		mWindow.OnWindow(Sub() f.btShowPrivacyPolicy.PerformClick())
 		Assert.NotNull(MainWindowFixture.WaitFor(Function() If(Opened().Contains("data/Datenschutzbestimmungen_de.pdf"), "", Nothing)))
 
 		mWindow.OnWindow(Sub()
