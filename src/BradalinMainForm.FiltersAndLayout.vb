@@ -219,7 +219,7 @@ Partial Public Class BradalinMainForm
         Util.writeToLog(Util.logMessageAction.LEAVE, "")
     End Sub
 
-    Private Sub ProxyEinstellungenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemProxySettings.Click
+    Private Sub menuItemProxySettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemProxySettings.Click
         Dim lFormProxyConfiguration As New FormProxyConfiguration(mSettingsManager)
         lFormProxyConfiguration.mApplicationSettings = mApplicationSettings
         lFormProxyConfiguration.ShowDialog()
@@ -394,8 +394,7 @@ Partial Public Class BradalinMainForm
     End Sub
 
     Private Sub setMinimumPanelSize()
-        Dim lSize As Size = New Size(725, 561)
-        Me.MinimumSize = lSize
+        Me.MinimumSize = New Size(725, 561)
         Me.PerformLayout()
         Me.AutoSize = False
 
@@ -465,7 +464,7 @@ Partial Public Class BradalinMainForm
 
         lSelfProcessName = Process.GetCurrentProcess.ProcessName
         selfProcessId = Util.GetProcessId(Process.GetCurrentProcess)
-        Util.writeToLog(5, "current process [name/id]=[" & lSelfProcessName & "/" & selfProcessId & "]")
+        Util.writeToLog(Util.logMessageAction.LOG, "current process [name/id]=[" & lSelfProcessName & "/" & selfProcessId & "]")
 
         ' ... check running processes and check if the owner is one of the already logged in users.
         If lSelfProcessName.EndsWith("vshost") Then
@@ -486,7 +485,7 @@ Partial Public Class BradalinMainForm
                         lProcessOwner = Util.GetProcessOwner(lProcesses(currentProcess))
                         lProcessFullPath = Util.GetProcessExecutablePath(lProcesses(currentProcess))
                         lProcessId = Util.GetProcessId(lProcesses(currentProcess))
-                        Util.writeToLog(5, "current process name/process path / process id/process user/current user=[" & lSelfProcessName & "/" & lProcessFullPath & "/" & lProcessId & "/" & lProcessOwner & "/" & SystemInformation.UserName().ToString() & "]")
+                        Util.writeToLog(Util.logMessageAction.LOG, "current process name/process path / process id/process user/current user=[" & lSelfProcessName & "/" & lProcessFullPath & "/" & lProcessId & "/" & lProcessOwner & "/" & SystemInformation.UserName & "]")
                         ' Processes whose owner or path cannot be read are skipped, and only the
                         ' first match is kept.
                         If lProcessOwner Is Nothing Or lProcessFullPath Is Nothing Then
@@ -495,7 +494,7 @@ Partial Public Class BradalinMainForm
                         If i = -1 Then
                             ' The owner test is a case-insensitive substring match on the user
                             ' name, so any owner string containing the current name counts.
-                            If lProcessFullPath.ToLower().EndsWith(".exe") And selfProcessId <> lProcessId And lProcessOwner.ToLower().Contains(SystemInformation.UserName().ToString().ToLower()) And Not (lProcessFullPath.ToLower().EndsWith("vshost.exe")) Then
+                            If lProcessFullPath.ToLower().EndsWith(".exe") And selfProcessId <> lProcessId And lProcessOwner.ToLower().Contains(SystemInformation.UserName.ToLower()) And Not (lProcessFullPath.ToLower().EndsWith("vshost.exe")) Then
                                 i = currentProcess
                             End If
                         End If
@@ -545,7 +544,7 @@ Partial Public Class BradalinMainForm
         GetChilds(Me)
         Dim c As Control
         For Each c In _controlList
-            Util.writeToLog(5, "Add control handler for control '" & c.GetType.FullName & "/" & c.Name & "'")
+            Util.writeToLog(Util.logMessageAction.LOG, "Add control handler for control '" & c.GetType.FullName & "/" & c.Name & "'")
             AddHandler c.LostFocus, AddressOf SetLastControl
         Next
     End Sub
@@ -570,7 +569,7 @@ Partial Public Class BradalinMainForm
         End If
     End Sub
 
-    Private Sub btnScaleUp_Click(sender As Object, e As System.EventArgs) Handles menuItemScaleUp.Click
+    Private Sub menuItemScaleUp_Click(sender As Object, e As System.EventArgs) Handles menuItemScaleUp.Click
         mSettingsManager.changeScaleLevel(DorsarioSettings.ScaleChangeType.INCREASE)
         ' Each step scales by 1.05 and a step down by its inverse, so one step up and one down
         ' return to the starting size. Ten steps up give about 1.63.
@@ -578,7 +577,7 @@ Partial Public Class BradalinMainForm
         saveUserConfiguration(mSettingsManager.getUserConfiguration())
     End Sub
 
-    Private Sub btnScalDown_Click(sender As Object, e As System.EventArgs) Handles menuItemScaleDown.Click
+    Private Sub menuItemScaleDown_Click(sender As Object, e As System.EventArgs) Handles menuItemScaleDown.Click
         mSettingsManager.changeScaleLevel(DorsarioSettings.ScaleChangeType.DECREASE)
         saveUserConfiguration(mSettingsManager.getUserConfiguration())
         scaleAppWindows(1 / 1.05)
@@ -630,7 +629,7 @@ Partial Public Class BradalinMainForm
         uControl.Font = mSettingsManager.getScaledFontForControl(Me.mDorsarioMainForm.Name, uControl.Name, uControl.Font.Style)
     End Sub
 
-    Private Sub ToolStripComboBox1_Click(sender As Object, e As System.EventArgs) Handles menuCbApplicationLanguage.SelectedIndexChanged
+    Private Sub menuCbApplicationLanguage_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles menuCbApplicationLanguage.SelectedIndexChanged
         menuSettings.HideDropDown()
 
         If menuCbApplicationLanguage.SelectedIndex = -1 Then
@@ -671,19 +670,19 @@ Partial Public Class BradalinMainForm
             lLanguage = lBradalinCultureInfo.getCultureString.Split("-")(0)
         End If
         ' Six directories with three extensions each give 18 cleanup results.
-        Dim lClientPdfDir As String = mSettingsManager.getSettings.clientSettings.dataDir
-        Dim lClientPdfDirPdf As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.dataDir, "pdf")
-        Dim lClientPdfDirImage As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.dataDir, "image")
+        Dim lClientDataDir As String = mSettingsManager.getSettings.clientSettings.dataDir
+        Dim lClientPdfDir As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.dataDir, "pdf")
+        Dim lClientImageDir As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.dataDir, "image")
         Dim lUpdatePdfDir As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.updateDir, "data", "pdf")
-        Dim lUpdateDirImage As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.updateDir, "data", "image")
+        Dim lUpdateImageDir As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.updateDir, "data", "image")
         Dim lUpdateDir As String = System.IO.Path.Combine(mSettingsManager.getSettings.clientSettings.updateDir, "data")
 
         Dim directoryList As New List(Of String)
+        directoryList.Add(lClientDataDir)
         directoryList.Add(lClientPdfDir)
-        directoryList.Add(lClientPdfDirPdf)
-        directoryList.Add(lClientPdfDirImage)
+        directoryList.Add(lClientImageDir)
         directoryList.Add(lUpdatePdfDir)
-        directoryList.Add(lUpdateDirImage)
+        directoryList.Add(lUpdateImageDir)
         directoryList.Add(lUpdateDir)
 
         cleanData(directoryList, lLanguage)

@@ -84,8 +84,8 @@ Partial Public Class BradalinMainForm
 
 	Private Shared Sub ApplyLocaleToControls(uComponentResourceManager As Global.System.ComponentModel.ComponentResourceManager, ctrl As Control, uCultureInfo As CultureInfo)
 		If TypeOf (ctrl) Is MenuStrip Then
-			Dim menu__1 As MenuStrip = DirectCast(ctrl, MenuStrip)
-			For Each item As ToolStripMenuItem In menu__1.Items
+			Dim menuStrip As MenuStrip = DirectCast(ctrl, MenuStrip)
+			For Each item As ToolStripMenuItem In menuStrip.Items
 				ApplyLocaleToToolStripItem(uComponentResourceManager, item, uCultureInfo)
 			Next
 		End If
@@ -112,8 +112,8 @@ Partial Public Class BradalinMainForm
 		component_resource_manager.ApplyResources(item, item.Name, culture_info)
 
 		If TypeOf (item) Is ToolStripMenuItem Then
-			Dim menu__1 As ToolStripMenuItem = DirectCast(item, ToolStripMenuItem)
-			For Each subitem As ToolStripItem In menu__1.DropDownItems
+			Dim menuItem As ToolStripMenuItem = DirectCast(item, ToolStripMenuItem)
+			For Each subitem As ToolStripItem In menuItem.DropDownItems
 				ApplyLocaleToToolStripItem(component_resource_manager, subitem, culture_info)
 			Next subitem
 		End If
@@ -258,11 +258,11 @@ Partial Public Class BradalinMainForm
 #End Region
 
 #Region "UI event handler"
-	Private Sub menuItemGetLanguages_Click(sender As Object, e As EventArgs) Handles menuItemGetRescueCardLanguages.Click
+	Private Sub menuItemGetRescueCardLanguages_Click(sender As Object, e As EventArgs) Handles menuItemGetRescueCardLanguages.Click
 		getRescueCardLanguages()
 	End Sub
 
-	Private Sub menuItemZoom_SelectedIndexChanged(sender As Object, e As EventArgs) Handles menuCbPictureZoom.SelectedIndexChanged
+	Private Sub menuCbPictureZoom_SelectedIndexChanged(sender As Object, e As EventArgs) Handles menuCbPictureZoom.SelectedIndexChanged
 		Dim uUserConfiguration As DorsarioSettings.UserConfiguration = mSettingsManager.getUserConfiguration()
 		' The zoom is stored as text in the user configuration, while the field below keeps the
 		' item itself.
@@ -284,7 +284,7 @@ Partial Public Class BradalinMainForm
 		'display all language versions of the pdx files in the menuCbRescuCardPdfLanguages
 
 		Dim files() As FileInfo
-		Dim fileInfo1 As DirectoryInfo
+		Dim rescueCardDirectory As DirectoryInfo
 		Dim langKode As String
 		Dim cbIndex As Integer = -1
 		Dim priorisierteSprache As String = ""
@@ -304,10 +304,10 @@ Partial Public Class BradalinMainForm
 			Throw New DirectoryNotFoundException(mRescueCardFolder)
 		End If
 
-		fileInfo1 = New DirectoryInfo(mRescueCardFolder)
+		rescueCardDirectory = New DirectoryInfo(mRescueCardFolder)
 
 		' Get a reference to each file in that directory.
-		files = fileInfo1.GetFiles("*.pdf")
+		files = rescueCardDirectory.GetFiles("*.pdf")
 
 		For Each stFile As FileInfo In files
 			' A file name here always ends in ".pdf", so Substring(0, 2) cannot fail, and
@@ -385,7 +385,7 @@ Partial Public Class BradalinMainForm
 
 	End Sub
 
-	Private Sub DatenaktualisierungEinstellungenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles menuItemDataUpdateSettings.Click
+	Private Sub menuItemDataUpdateSettings_Click(sender As Object, e As EventArgs) Handles menuItemDataUpdateSettings.Click
 		Dim updateStarted As Boolean = False
 		Dim settingsDeltaUpdate As FormSettingsDeltaUpdate = New FormSettingsDeltaUpdate(mSettingsManager)
 
@@ -402,8 +402,8 @@ Partial Public Class BradalinMainForm
 		End If
 	End Sub
 
-	Private Sub textRescueCardId_EnterByVal(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles textRescueCardId.KeyDown
-		If e.KeyCode = 13 Then
+	Private Sub textRescueCardId_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles textRescueCardId.KeyDown
+		If e.KeyCode = Keys.Enter Then
 			Dim uFza As String
 			Dim uHst As String
 			Dim uLfnr As String
@@ -499,13 +499,11 @@ Partial Public Class BradalinMainForm
 
 #Region "form utilities"
 	Private Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
-		Dim tmp As String
-		Dim uReturn As Boolean
+		Dim updateStarted As Boolean
 
 		If mApplicationSettings IsNot Nothing Then
-			tmp = mApplicationSettings.getUpdateTypeApplicationExit()
-			uReturn = False
-			utility.TimerSettings.checkUpdateSettings(tmp, uReturn)
+			updateStarted = False
+			utility.TimerSettings.checkUpdateSettings(mApplicationSettings.getUpdateTypeApplicationExit(), updateStarted)
 		End If
 
 		' Errors during the exit update are swallowed so that they cannot block closing.
@@ -525,7 +523,7 @@ Partial Public Class BradalinMainForm
 	End Sub
 
 	'not used in productive release, only for command line option --dataupdate
-	Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnStartDataUpdate.Click
+	Private Sub btnStartDataUpdate_Click(sender As Object, e As EventArgs) Handles btnStartDataUpdate.Click
 		doUpdate(True)
 	End Sub
 
@@ -634,7 +632,7 @@ Partial Public Class BradalinMainForm
 				licenseNumber = tbVehicleLicenceNumber.Text
 			End If
 			Me.Refresh()
-			lisencePlateNumber = licenseNumber
+			licencePlateNumber = licenseNumber
 			getVehicleDataFromLicencePlate(cbVehicleLicenceNumberCountryCode.Text, licenseNumber)
 		End If
 	End Sub
@@ -659,7 +657,7 @@ Partial Public Class BradalinMainForm
 			End If
 		Catch ex As Exception
 			' Unexpected exceptions are shown with the base exception's stack trace.
-			Dim uke As New exceptions.UnknownException(ex.GetBaseException.StackTrace.ToString)
+			Dim uke As New exceptions.UnknownException(ex.GetBaseException.StackTrace)
 			uke.showMessage(MsgBoxStyle.Exclamation, False)
 		End Try
 		' This runs after the Try block, so the message filter is removed even when the search

@@ -109,23 +109,23 @@ Partial Public Class BradalinMainForm
         Else
             Me.setToolTipFormSuchbaumCombo(cbKarosserieAv, ttKarosserieAv)
             ' Same cascade as above, starting from the body level.
-            Me.SuchbaumAuswahl(-3,
-                               -3,
-                               -3,
-                               -3,
-                               -3,
-                               -1,
-                               -2,
+            Me.SuchbaumAuswahl(sbaNoChange,
+                               sbaNoChange,
+                               sbaNoChange,
+                               sbaNoChange,
+                               sbaNoChange,
+                               sbaIncludeAll,
+                               sbaCleanAndLock,
                                False)
 
             If cbSonstigeAv1.Items.Count = 1 Then
-                Me.SuchbaumAuswahl(-3,
-                                   -3,
-                                   -3,
-                                   -3,
-                                   -3,
-                                   -3,
-                                   -1,
+                Me.SuchbaumAuswahl(sbaNoChange,
+                                   sbaNoChange,
+                                   sbaNoChange,
+                                   sbaNoChange,
+                                   sbaNoChange,
+                                   sbaNoChange,
+                                   sbaIncludeAll,
                                    False)
             End If
         End If
@@ -136,13 +136,13 @@ Partial Public Class BradalinMainForm
             Me.ttSonstigeAv1.Active = False
         Else
             Me.setToolTipFormSuchbaumCombo(cbSonstigeAv1, ttSonstigeAv1)
-            Me.SuchbaumAuswahl(-3,
-                               -3,
-                               -3,
-                               -3,
-                               -3,
-                               -3,
-                               -1,
+            Me.SuchbaumAuswahl(sbaNoChange,
+                               sbaNoChange,
+                               sbaNoChange,
+                               sbaNoChange,
+                               sbaNoChange,
+                               sbaNoChange,
+                               sbaIncludeAll,
                                False)
         End If
     End Sub
@@ -165,7 +165,7 @@ Partial Public Class BradalinMainForm
 #Region "eventHandlers"
 #Region "formEventHandlers"
 #Region "formEventHandlers SuchbaumAuswahl"
-    Private Sub SuchbaumAuswahlZurücksetzenButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetManualSelection.Click
+    Private Sub btnResetManualSelection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetManualSelection.Click
         Me.ResetSuchbaumauswahlFilter(True, True, True, True, True, True)
     End Sub
 
@@ -192,13 +192,13 @@ Partial Public Class BradalinMainForm
         ' The data lists are emptied before the picture view and item resets, so those run against
         ' an empty selection.
         resetRescuCardIdItems()
-        Me.SuchbaumAuswahl(-3,
-                           -1,
-                           -2,
-                           -2,
-                           -2,
-                           -2,
-                           -2,
+        Me.SuchbaumAuswahl(sbaNoChange,
+                           sbaIncludeAll,
+                           sbaCleanAndLock,
+                           sbaCleanAndLock,
+                           sbaCleanAndLock,
+                           sbaCleanAndLock,
+                           sbaCleanAndLock,
                            False)
         Me.VehiclePicturesView(True)
         ' An index of -1 clears, deselects and disables both PDF combos and their buttons.
@@ -239,15 +239,14 @@ Partial Public Class BradalinMainForm
         Dim vehiclePictureWidth As Integer = 250
         Dim vehiclePictureHeight As Integer = 250
         Dim myImagePosX As Integer = 0
-        Dim vehiclePictureSize As Size
         Dim vehiclePictureGraphics As Graphics
         Dim vehiclePicturedSkalierungX As Double
         Dim vehiclePicturedSkalierungY As Double
         Dim viewOrder As String
-        Dim fm_ro_lfnrViewOrder_List As List(Of String)
+        Dim pictureFileNames As List(Of String)
         Dim myImagePosY As Integer
-        Dim lastFm_ro_lfnr As String
-        Dim srcRectangle As Rectangle
+        Dim lastLfnr As String
+        Dim destRectangle As Rectangle
 
         Dim lPreviousPicture As Image = VehicleImagesPictureBox.Image
         If Me.SuchbaumAuswahlIsCompleteForVehiclePictures() Then
@@ -255,7 +254,7 @@ Partial Public Class BradalinMainForm
             ' When uLoadFiles is False, no files are read, and the bitmaps and rectangles from the
             ' last load are drawn again.
             If uLoadFiles Then
-                fm_ro_lfnrViewOrder_List = New List(Of String)
+                pictureFileNames = New List(Of String)
                 For dorsarioDataListEntries As Integer = 0 To mDorsarioDataList.Count - 1
                     dorsarioData = mDorsarioDataList(dorsarioDataListEntries)
                     ' Picture file names are the padded key fields joined by the separator, then
@@ -267,7 +266,7 @@ Partial Public Class BradalinMainForm
                         dorsarioData.getLfnr.PadLeft(4, "0"c)
 
                     For viewOrderIndex As Integer = 0 To mViewOrder.Count - 1
-                        fm_ro_lfnrViewOrder_List.Add(hfnr + mFileFieldSeparatorChar + mViewOrder.Item(viewOrderIndex) + Me.vehiclePicturesPreviewExtension)
+                        pictureFileNames.Add(hfnr + mFileFieldSeparatorChar + mViewOrder.Item(viewOrderIndex) + Me.vehiclePicturesPreviewExtension)
                     Next
                 Next
 
@@ -284,20 +283,20 @@ Partial Public Class BradalinMainForm
                     lOldImage.Dispose()
                 Next
                 mVehicleBitmapDictionary = New Dictionary(Of Bitmap, Rectangle)
-                lastFm_ro_lfnr = Nothing
+                lastLfnr = Nothing
                 Dim vehicleImagingSearchSplit() As String
                 Dim vehicleImagingSearchPicturePath As String
                 Dim vehicleImage As Bitmap
-                For vehicleImagingSearchIndex As Integer = 0 To fm_ro_lfnrViewOrder_List.Count - 1
-                    vehicleImagingSearchPicturePath = System.IO.Path.Combine(vehiclePicturesFolder, fm_ro_lfnrViewOrder_List.Item(vehicleImagingSearchIndex))
+                For vehicleImagingSearchIndex As Integer = 0 To pictureFileNames.Count - 1
+                    vehicleImagingSearchPicturePath = System.IO.Path.Combine(vehiclePicturesFolder, pictureFileNames.Item(vehicleImagingSearchIndex))
                     utility.Util.writeToLog(utility.Util.logMessageAction.LOG, "Picture File: '" & vehicleImagingSearchPicturePath & "'")
                     Try
                         If File.Exists(vehicleImagingSearchPicturePath) Then
                             vehicleImage = New Bitmap(vehicleImagingSearchPicturePath)
-                            vehicleImagingSearchSplit = fm_ro_lfnrViewOrder_List.Item(vehicleImagingSearchIndex).Split(CChar(mFileFieldSeparatorChar))
+                            vehicleImagingSearchSplit = pictureFileNames.Item(vehicleImagingSearchIndex).Split(CChar(mFileFieldSeparatorChar))
                             ' Rows are keyed only on the third field (lfnr). Files with the same
                             ' lfnr go side by side, and a new lfnr starts a new row below.
-                            If lastFm_ro_lfnr = vehicleImagingSearchSplit.GetValue(2) Then
+                            If lastLfnr = vehicleImagingSearchSplit.GetValue(2) Then
                                 ' The step across a row is 3.1 times the scale, and the step down
                                 ' is 1.9 times the scale. These are fixed offsets, not derived
                                 ' from image size. With scale 25 the step right is 77.5, which is
@@ -311,7 +310,7 @@ Partial Public Class BradalinMainForm
                                 End If
                             Else
                                 myImagePosX = 0
-                                If lastFm_ro_lfnr Is Nothing Then
+                                If lastLfnr Is Nothing Then
                                     ' The very first image replaces the 250 px default width, even
                                     ' if it is narrower.
                                     vehiclePictureWidth = myImagePosX + vehicleImage.Width / 100 * vehiclePicturedSkalierung
@@ -322,14 +321,14 @@ Partial Public Class BradalinMainForm
                                     ' appears, the 250 px default height stays.
                                     vehiclePictureHeight = myImagePosY + vehicleImage.Height / 100 * vehiclePicturedSkalierung
                                 End If
-                                lastFm_ro_lfnr = CStr(vehicleImagingSearchSplit.GetValue(2))
+                                lastLfnr = CStr(vehicleImagingSearchSplit.GetValue(2))
                             End If
-                            srcRectangle = New Rectangle(myImagePosX, myImagePosY, CInt(vehicleImage.Width / 100 * vehiclePicturedSkalierung), CInt(vehicleImage.Height / 100 * vehiclePicturedSkalierung))
+                            destRectangle = New Rectangle(myImagePosX, myImagePosY, CInt(vehicleImage.Width / 100 * vehiclePicturedSkalierung), CInt(vehicleImage.Height / 100 * vehiclePicturedSkalierung))
 
                             ' Each Bitmap instance is its own key, so images with the same file
                             ' never collide. The dictionary keeps the bitmaps, and their files,
                             ' open for later redraws.
-                            mVehicleBitmapDictionary.Add(vehicleImage, srcRectangle)
+                            mVehicleBitmapDictionary.Add(vehicleImage, destRectangle)
                         End If
 
                     Catch ex As Exception
@@ -348,8 +347,7 @@ Partial Public Class BradalinMainForm
             Next
             vehiclePictureGraphics.Dispose()
             VehicleImagesPictureBox.Image = vehiclePicture
-            vehiclePictureSize = New Size(vehiclePictureWidth, vehiclePictureHeight)
-            VehicleImagesPictureBox.Size = vehiclePictureSize
+            VehicleImagesPictureBox.Size = New Size(vehiclePictureWidth, vehiclePictureHeight)
         Else
             ' If the selection is not complete enough for pictures, a blank 250 x 250 image
             ' replaces any previous one.
@@ -451,7 +449,7 @@ Partial Public Class BradalinMainForm
     ''' first.
     ''' </summary>
     Private Function fillRescueCardListAndOpenPdf(ByVal uFzaCode As String, ByVal uHstCode As String, ByVal uLfnr As String) As Boolean
-        Dim fillRescueCardList As Boolean = False
+        Dim languageMatched As Boolean = False
         Dim selectedIndex As Integer
 
         If uFzaCode.Trim = "" Or uHstCode.Trim = "" Or uLfnr.Trim = "" Then
@@ -485,7 +483,7 @@ Partial Public Class BradalinMainForm
             ' code is compared as it stands. If several files match, the last one wins.
             If mRescueCard.getLanguageCode = mSettingsManager.getUserConfiguration.rescuecardLanguagePriority.ToLower Then
                 selectedIndex = rescueCardListEntries
-                fillRescueCardList = True
+                languageMatched = True
             End If
         Next
 
@@ -493,7 +491,7 @@ Partial Public Class BradalinMainForm
         ' Auto-open needs all of the following: a language match, no key navigation, auto-open
         ' switched on, and the form still having focus. Without a match the list is still filled,
         ' but nothing opens.
-        If (fillRescueCardList And Not cbNavigationByKey) And _
+        If (languageMatched And Not cbNavigationByKey) And _
             gAutoOpenRescueCard = True And _
             Not gFormFocusLost Then
 
@@ -506,9 +504,9 @@ Partial Public Class BradalinMainForm
             If Me.fuelCategoryValue = 1 And _
                 gAutoOpenRescueCard = True Then
                 Dim warningText As String = Me.mClientDatabase.getWarningText(pdfFileLanguage)
-                ' This local list holds the labels for the PDF language. Me.vehicleList, which is
+                ' vehicleLabels holds the labels for the PDF language. Me.vehicleList, which is
                 ' also passed, is the form field.
-                Dim vehicleList As ArrayList = Me.mClientDatabase.getvehicleLabels(pdfFileLanguage)
+                Dim vehicleLabels As ArrayList = Me.mClientDatabase.getvehicleLabels(pdfFileLanguage)
                 Dim additionalTextDe As String = Me.mClientDatabase.getadditionalTextDe
                 Dim additionalTextEn As String = Me.mClientDatabase.getadditionalTextEn
                 Dim pdfPassword As String = Me.mClientDatabase.getPdfPassword
@@ -517,7 +515,7 @@ Partial Public Class BradalinMainForm
                 ' This reads mDorsarioDataList(0), so this branch needs at least one data entry.
                 textRescueCardId_SetText(mDorsarioDataList(0).getFzaCode, mDorsarioDataList(0).getHstCode, mDorsarioDataList(0).getLfnr)
 
-                utility.Util.OpenPdfFile("Rettungsdatenblatt", Me.mRescueCard.getFilename, Me.fuelCategoryValue, warningText, pdfPassword, Me.vehicleList, Me.rescueCardIdVal, Me.lisencePlateNumber, vehicleList, additionalTextDe, additionalTextEn)
+                utility.Util.OpenPdfFile("Rettungsdatenblatt", Me.mRescueCard.getFilename, Me.fuelCategoryValue, warningText, pdfPassword, Me.vehicleList, Me.rescueCardIdVal, Me.licencePlateNumber, vehicleLabels, additionalTextDe, additionalTextEn)
             Else
                 textRescueCardId.Focus()
                 utility.Util.OpenPdfFile("Rettungsdatenblatt", Me.mRescueCard.getFilename)
@@ -529,7 +527,7 @@ Partial Public Class BradalinMainForm
         Return (Not Me.cbRescuecardFileList.SelectedIndex = -1)
     End Function
 
-    Private Sub RettungsdatenblattÖffnenButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRescueCardOpen.Click
+    Private Sub btnRescueCardOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRescueCardOpen.Click
         ' The button is enabled only with a valid selection, so SelectedItem is set here. Its
         ' members are bound late.
         Dim filename As String = CStr(Me.cbRescuecardFileList.SelectedItem.getFilename)
@@ -540,11 +538,11 @@ Partial Public Class BradalinMainForm
             If File.Exists(filename) Then
                 If Me.fuelCategoryValue = 1 Then
                     warningText = Me.mClientDatabase.getWarningText(pdfFileLanguage)
-                    Dim vehicleList As ArrayList = Me.mClientDatabase.getvehicleLabels(pdfFileLanguage)
+                    Dim vehicleLabels As ArrayList = Me.mClientDatabase.getvehicleLabels(pdfFileLanguage)
                     Dim additionalTextDe As String = Me.mClientDatabase.getadditionalTextDe
                     Dim additionalTextEn As String = Me.mClientDatabase.getadditionalTextEn
                     Dim pdfPassword As String = Me.mClientDatabase.getPdfPassword
-                    utility.Util.OpenPdfFile("Rettungsdatenblatt", filename, Me.fuelCategoryValue, warningText, pdfPassword, Me.vehicleList, Me.rescueCardIdVal, Me.lisencePlateNumber, vehicleList, additionalTextDe, additionalTextEn)
+                    utility.Util.OpenPdfFile("Rettungsdatenblatt", filename, Me.fuelCategoryValue, warningText, pdfPassword, Me.vehicleList, Me.rescueCardIdVal, Me.licencePlateNumber, vehicleLabels, additionalTextDe, additionalTextEn)
                 Else
                     utility.Util.OpenPdfFile("Rettungsdatenblatt", filename)
                 End If
@@ -590,7 +588,7 @@ Partial Public Class BradalinMainForm
         End If
     End Sub
 
-    Private Sub RechtlicheHinweiseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLegalNotice.Click
+    Private Sub btnLegalNotice_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLegalNotice.Click
         Dim filename As String = CStr(Me.cbLegalNoticeFileList.SelectedItem.getFilename)
         Try
             If File.Exists(filename) Then
@@ -603,7 +601,7 @@ Partial Public Class BradalinMainForm
         End Try
     End Sub
 
-    Private Sub cbLanguages_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCbRescuCardPdfLanguages.SelectedIndexChanged
+    Private Sub menuCbRescuCardPdfLanguages_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCbRescuCardPdfLanguages.SelectedIndexChanged
         If menuCbRescuCardPdfLanguages.SelectedIndex > -1 Then
             Dim userConfig As UserConfiguration = mSettingsManager.getUserConfiguration
             ' The language is stored before refilling, because both lists select their entry from
@@ -625,7 +623,7 @@ Partial Public Class BradalinMainForm
 
 
 #Region "Settings in MenuItemSettings"
-    Private Sub KundenUndBenutzereinstellungenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemCustomerData.Click
+    Private Sub menuItemCustomerData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemCustomerData.Click
         Dim frm As New FormDatCustomerSettings(mSettingsManager, New utility.clsComputerInfo)
 
         frm.ShowDialog()

@@ -21,11 +21,11 @@ Partial Public Class BradalinMainForm
         ' -2 clears and locks the list and -1 rebuilds it. Any other value leaves the list
         ' untouched. Only uSonstigeAv1 is read; every filter value comes from the current combo
         ' box selections.
-        If uSonstigeAv1 = -2 Then
+        If uSonstigeAv1 = sbaCleanAndLock Then
             cbSonstigeAv1.Enabled = False
             cbSonstigeAv1.Items.Clear()
 
-        ElseIf uSonstigeAv1 = -1 Then
+        ElseIf uSonstigeAv1 = sbaIncludeAll Then
             Dim query As String = ""
 
             cbSonstigeAv1.Enabled = True
@@ -72,39 +72,39 @@ Partial Public Class BradalinMainForm
             End If
 
             Dim resultDt As DataTable = mClientDatabase.dbReadDataTable(query)
-            Dim resultListOfAu As New ArrayList
-            Dim lAbEreignisAuSubstituted As String = ""
-            Dim lAbEreignisAuInserted As Boolean = False
-            Dim lAbEreignisAuNumberZero As Integer
+            Dim itemList As New ArrayList
+            Dim avText As String = ""
+            Dim avTextSet As Boolean = False
+            Dim avCode As Integer
 
             For Each resultRow In resultDt.Rows
                 ' A code-0 row is relabelled only when the list offers more than one choice. A
                 ' lone code-0 row keeps its database text and is then auto-selected below.
                 If resultDt.Rows.Count > 1 And resultRow(0) = 0 Then
                     If String.IsNullOrEmpty(mClientDatabase.getAllOthersAvText()) Then
-                        resultListOfAu.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
+                        itemList.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
                     Else
-                        lAbEreignisAuInserted = True
+                        avTextSet = True
                         resultRow(1) = mClientDatabase.getAllOthersAvText()
-                        lAbEreignisAuSubstituted = mClientDatabase.getAllOthersAvText()
-                        lAbEreignisAuNumberZero = resultRow(0)
-                        resultListOfAu.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
+                        avText = mClientDatabase.getAllOthersAvText()
+                        avCode = resultRow(0)
+                        itemList.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
                     End If
                 Else
-                    resultListOfAu.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
+                    itemList.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
                 End If
             Next
 
-            If lAbEreignisAuInserted = True Then
+            If avTextSet = True Then
                 ' RemoveAt(0) drops whatever is first, not the code-0 item by search. It only
                 ' moves the code-0 entry to the end if the query returned that row first. Example:
                 ' rows (0,x), (5,A), (7,B) with getAllOthersAvText "T" give the list A, B, T with code 0.
-                resultListOfAu.RemoveAt(0)
-                resultListOfAu.Insert(resultListOfAu.Count, New Entities.Ausstattung(lAbEreignisAuNumberZero, lAbEreignisAuSubstituted))
+                itemList.RemoveAt(0)
+                itemList.Insert(itemList.Count, New Entities.Ausstattung(avCode, avText))
             End If
 
-            For i As Integer = 0 To resultListOfAu.Count - 1
-                cbSonstigeAv1.Items.Add(resultListOfAu.Item(i))
+            For i As Integer = 0 To itemList.Count - 1
+                cbSonstigeAv1.Items.Add(itemList.Item(i))
             Next
 
             setDropDownWidth(cbSonstigeAv1, 0) 'set dropdown width to maximum string width of all items.
@@ -139,7 +139,7 @@ Partial Public Class BradalinMainForm
         writeToLog(logMessageAction.enter, "")
 
         ' Unlike the first equipment list, every value other than -2 rebuilds this list.
-        If sonstigeAusstattung2 = -2 Then
+        If sonstigeAusstattung2 = sbaCleanAndLock Then
             cbSonstigeAv2.Enabled = False
             cbSonstigeAv2.Items.Clear()
 
@@ -185,36 +185,36 @@ Partial Public Class BradalinMainForm
                 query &= getUtFilter("and", "z.")
             End If
             Dim resultDt As DataTable = mClientDatabase.dbReadDataTable(query)
-            Dim resultListOfAu As New ArrayList
-            Dim lAbEreignisAuSubstituted As String = ""
-            Dim lAbEreignisAuInserted As Boolean = False
-            Dim lAbEreignisAuNumberZero As Integer
+            Dim itemList As New ArrayList
+            Dim avText As String = ""
+            Dim avTextSet As Boolean = False
+            Dim avCode As Integer
 
             For Each resultRow In resultDt.Rows
                 If resultDt.Rows.Count > 1 And resultRow(0) = 0 Then
                     If String.IsNullOrEmpty(mClientDatabase.getAllOthersAvText()) Then
-                        resultListOfAu.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
+                        itemList.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
                     Else
-                        lAbEreignisAuInserted = True
+                        avTextSet = True
                         resultRow(1) = mClientDatabase.getAllOthersAvText()
-                        lAbEreignisAuSubstituted = mClientDatabase.getAllOthersAvText()
-                        lAbEreignisAuNumberZero = resultRow(0)
-                        resultListOfAu.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
+                        avText = mClientDatabase.getAllOthersAvText()
+                        avCode = resultRow(0)
+                        itemList.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
                     End If
                 Else
-                    resultListOfAu.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
+                    itemList.Add(New Entities.Ausstattung(resultRow(0), resultRow(1)))
                 End If
             Next
 
-            If lAbEreignisAuInserted = True Then
+            If avTextSet = True Then
                 ' Same rule as the first list: index 0 is removed and a code-0 entry is appended,
                 ' so the code-0 row must come back first for it to end up last.
-                resultListOfAu.RemoveAt(0)
-                resultListOfAu.Insert(resultListOfAu.Count, New Entities.Ausstattung(lAbEreignisAuNumberZero, lAbEreignisAuSubstituted))
+                itemList.RemoveAt(0)
+                itemList.Insert(itemList.Count, New Entities.Ausstattung(avCode, avText))
             End If
 
-            For i As Integer = 0 To resultListOfAu.Count - 1
-                cbSonstigeAv2.Items.Add(resultListOfAu.Item(i))
+            For i As Integer = 0 To itemList.Count - 1
+                cbSonstigeAv2.Items.Add(itemList.Item(i))
             Next
 
             setDropDownWidth(cbSonstigeAv2, 0) 'set dropdown width to maximum string width of all items.
@@ -297,11 +297,11 @@ Partial Public Class BradalinMainForm
         writeToLog(logMessageAction.leave, "")
     End Sub
 
-    Private Sub BeendenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemApplicationExit.Click
+    Private Sub menuItemApplicationExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemApplicationExit.Click
         Application.Exit()
     End Sub
 
-    Private Sub DatenbankToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemSelectDatabase.Click
+    Private Sub menuItemSelectDatabase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemSelectDatabase.Click
         Try
             mSettingsManager.SelectClientDatabase()
             InitialRettungsdatenblaetter(True)
@@ -310,7 +310,7 @@ Partial Public Class BradalinMainForm
         End Try
     End Sub
 
-    Private Sub ÜberToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemAbout.Click
+    Private Sub menuItemAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemAbout.Click
         MsgBox("BellaDor® - BRADALIN" & vbCrLf & vbCrLf & _
                "Version " + Application.ProductVersion _
                 & " (Rev. " & "125894M" & ")" & vbCrLf & vbCrLf & copyright, MsgBoxStyle.Information, "BellaDor® - BRADALIN")

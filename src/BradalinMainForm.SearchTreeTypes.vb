@@ -11,10 +11,10 @@ Partial Public Class BradalinMainForm
         Dim sqlReadHaupttyp As String
         ' Only -2 and -1 change the list. -2 clears and disables it, -1 reloads it, and any other
         ' value leaves it as it is.
-        If haupttyp = -2 Then
+        If haupttyp = sbaCleanAndLock Then
             cbHaupttyp.Enabled = False
             cbHaupttyp.Items.Clear()
-        ElseIf haupttyp = -1 Then
+        ElseIf haupttyp = sbaIncludeAll Then
             sqlReadHaupttyp = ""
             cbHaupttyp.Enabled = True
             cbHaupttyp.Items.Clear()
@@ -81,10 +81,10 @@ Partial Public Class BradalinMainForm
         Dim sqlReadMotor As String
         Dim avText As String
         Dim avCode As Integer
-        If motor = -2 Then
+        If motor = sbaCleanAndLock Then
             cbMotorAv.Items.Clear()
             cbMotorAv.Enabled = False
-        ElseIf motor = -1 Then
+        ElseIf motor = sbaIncludeAll Then
             sqlReadMotor = ""
             avText = ""
             cbMotorAv.Enabled = True
@@ -193,10 +193,10 @@ Partial Public Class BradalinMainForm
         Dim sqlReadKarosserie As String
         Dim avText As String
         Dim avCode As Integer
-        If karosserie = -2 Then
+        If karosserie = sbaCleanAndLock Then
             cbKarosserieAv.Enabled = False
             cbKarosserieAv.Items.Clear()
-        ElseIf karosserie = -1 Then
+        ElseIf karosserie = sbaIncludeAll Then
             sqlReadKarosserie = ""
             cbKarosserieAv.Enabled = True
             cbKarosserieAv.Items.Clear()

@@ -20,19 +20,19 @@ Partial Public Class BradalinMainForm
 
     Public Sub AddMessageFilter()
         Cursor = Cursors.WaitCursor
-        Application.AddMessageFilter(CType(Me, System.Windows.Forms.IMessageFilter))
+        Application.AddMessageFilter(Me)
     End Sub
 
 
     Public Sub RemoveMessageFilter()
-        Application.RemoveMessageFilter(CType(Me, System.Windows.Forms.IMessageFilter))
+        Application.RemoveMessageFilter(Me)
         Cursor = Cursors.Default
     End Sub
 
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Util.writeToLog(utility.Util.logMessageAction.ENTER, "")
 
-        AddHandler Application.ApplicationExit, AddressOf GarbageCollection
+        AddHandler Application.ApplicationExit, AddressOf StopClientServiceOnExit
 
         Dim activationData As activateApplicationResponseType = Nothing
 
@@ -62,7 +62,7 @@ Partial Public Class BradalinMainForm
 
             Try
 
-                ' The form stays hidden while it initializes and is shown at 153.
+                ' The form stays hidden while it initializes and is shown once the settings are read.
                 Me.Hide()
 
                 'publish main form
@@ -157,7 +157,7 @@ Partial Public Class BradalinMainForm
                     'Initialize minimum save date for MergedPdf
 
                     Dim folderPath As String = IO.Path.Combine(mSettingsManager.getSettings.clientSettings.dataDir, "MergedPdf")
-                    ' The string is negated at 191 and converted to a number. For example, "7"
+                    ' The string is negated below and converted to a number. For example, "7"
                     ' deletes files last written before midnight seven days ago. A value that is
                     ' not numeric throws into the general Catch, which ends the application.
                     Dim minimumSaveTimeSpan As String = mSettingsManager.getSettings.clientSettings.minDaysToDelete.ToString()
@@ -278,7 +278,7 @@ Partial Public Class BradalinMainForm
             End If
         Catch ex As Exception
             ' Shown as a failed update is: with a message, and the window comes back.
-            Dim uke As New exceptions.UnknownException(ex.GetBaseException.StackTrace.ToString)
+            Dim uke As New exceptions.UnknownException(ex.GetBaseException.StackTrace)
             uke.showMessage(MsgBoxStyle.Exclamation, False)
             Me.Show()
         End Try
@@ -603,7 +603,7 @@ Partial Public Class BradalinMainForm
     ''' <summary>
     ''' Runs when the application exits: stops the client service so its port is released.
     ''' </summary>
-    Private Sub GarbageCollection(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub StopClientServiceOnExit(ByVal sender As Object, ByVal e As EventArgs)
         clientservices.BradalinClientServiceHost.stopService()
     End Sub
 

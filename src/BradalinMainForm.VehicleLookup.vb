@@ -26,7 +26,7 @@ Partial Public Class BradalinMainForm
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
 
-#Region "webcam scanning"
+#Region "licence plate and HSN/TSN lookup"
 
     Private Sub getVehicleDataFromLicencePlate(ByVal uCountryCode As String, ByVal uLicencePlateNumber As String)
         Dim lTimerSettings As New TimerSettings
@@ -35,22 +35,17 @@ Partial Public Class BradalinMainForm
 
         Dim TestLocalDB As Boolean = False
 
-        Dim gteCountryCode, gteLicencePlateNumber As String
-
         Dim getVehicleDataResponse As getVehicleDataResponseType
         Dim j As Integer
-        Dim gteVehicleIdListe As String
         Dim vehicleData As vehicleDataType
         Dim webEx As System.Net.WebException
         Dim k As Integer
         Dim scex As exceptions.ServerCommunicationException
         Dim nvdd As exceptions.NoVehicleDataDeliveredException
-        Dim msex As exceptions.ServerErrorException
+        Dim serverErrorEx As exceptions.ServerErrorException
         Dim uke As exceptions.UnknownException
         Dim ex As Exception
 
-        gteCountryCode = uCountryCode
-        gteLicencePlateNumber = uLicencePlateNumber
         ' Clears all selection filters and the displayed KBA data first, so nothing from an
         ' earlier lookup survives into this one.
         ResetSuchbaumauswahlFilter(True, True, True, True, True, True)
@@ -63,10 +58,10 @@ Partial Public Class BradalinMainForm
             AddMessageFilter()
             ' Plates starting with "__" skip the web service and run the local HSN/TSN test lookup
             ' instead.
-            If Not gteLicencePlateNumber.StartsWith("__") Then
+            If Not uLicencePlateNumber.StartsWith("__") Then
                 Try
                     Try
-                        getVehicleDataResponse = lTimerSettings.getVehicleData(gteCountryCode, gteLicencePlateNumber)
+                        getVehicleDataResponse = lTimerSettings.getVehicleData(uCountryCode, uLicencePlateNumber)
                     Catch webEx
                         Throw New exceptions.ServerCommunicationException(webEx, mSettingsManager.getWebServiceAdapter(False).Url, mSettingsManager.getProxyConfiguration())
                     End Try
@@ -83,11 +78,10 @@ Partial Public Class BradalinMainForm
                     ' A missing vehicle array raises a message. An empty array only skips the loop
                     ' and shows nothing.
                     If getVehicleDataResponse.vehicleData Is Nothing Then
-                        Throw New exceptions.NoVehicleDataDeliveredException(gteLicencePlateNumber)
+                        Throw New exceptions.NoVehicleDataDeliveredException(uLicencePlateNumber)
                     End If
 
                     k = getVehicleDataResponse.vehicleData.Length
-                    gteVehicleIdListe = ""
                     ' Each delivered record is loaded in turn, so with several records the text
                     ' boxes end up showing the last one. vehicleList also grows by four entries
                     ' per record.
@@ -100,14 +94,14 @@ Partial Public Class BradalinMainForm
                     scex.showMessage()
                 Catch nvdd
                     nvdd.showMessage(MsgBoxStyle.Exclamation, False)
-                Catch msex
-                    msex.showMessage()
+                Catch serverErrorEx
+                    serverErrorEx.showMessage()
                 Catch ex
                     ' Unexpected exceptions are shown with the base exception's stack trace.
-                    uke = New exceptions.UnknownException(ex.GetBaseException.StackTrace.ToString)
+                    uke = New exceptions.UnknownException(ex.GetBaseException.StackTrace)
                     uke.showMessage(MsgBoxStyle.Exclamation, False)
                 End Try
-            ElseIf gteLicencePlateNumber.StartsWith("__") Or TestLocalDB Then
+            ElseIf uLicencePlateNumber.StartsWith("__") Or TestLocalDB Then
                 If MsgBox("Lokale Suche durchführen?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     Dim lHsn As String = ""
                     Dim lTsn As String = ""
@@ -164,7 +158,7 @@ Partial Public Class BradalinMainForm
                 End If
             End If
         Catch ex
-            uke = New exceptions.UnknownException(ex.GetBaseException.StackTrace.ToString)
+            uke = New exceptions.UnknownException(ex.GetBaseException.StackTrace)
             uke.showMessage(MsgBoxStyle.Exclamation, False)
         End Try
 
@@ -175,8 +169,8 @@ Partial Public Class BradalinMainForm
     ''' Loads one vehicle by HSN/TSN and narrows the selection lists. It ends either with manual
     ''' selection, or with a unique result that disables the lists and opens the rescue sheet.
     ''' </summary>
-    Private Sub setVehicleDataFromDatabase(ByVal uHsn As String, ByVal uTsn As String, ByVal uEnableFuelWarning As Integer, ByVal uFuelName As String, ByVal uVin As String)
-        Dim hstSet As New HashSet(Of Integer)
+    Private Sub setVehicleDataFromDatabase(ByVal uHsn As String, ByVal uTsn As String, ByVal uFuelCategory As Integer, ByVal uFuelName As String, ByVal uVin As String)
+        Dim missingHstSet As New HashSet(Of Integer)
         Dim sqlString As String
         Dim dt As DataTable
         Dim hstSetMain As HashSet(Of Integer)
@@ -186,8 +180,8 @@ Partial Public Class BradalinMainForm
         fillUtFilter(mHsnTsn)
         ' Stays True from here until the last line of this method.
         GetVehicleDataSemaphor = True
-        Util.writeToLog(Util.logMessageAction.LOG, "vehicle data [HSN/TSN/FuelCategory/FuelName/VIN]: " & uHsn & "/" & uTsn & "/" & uEnableFuelWarning & "/" & uFuelName & "/" & uVin)
-        fuelCategoryValue = uEnableFuelWarning
+        Util.writeToLog(Util.logMessageAction.LOG, "vehicle data [HSN/TSN/FuelCategory/FuelName/VIN]: " & uHsn & "/" & uTsn & "/" & uFuelCategory & "/" & uFuelName & "/" & uVin)
+        fuelCategoryValue = uFuelCategory
         vehicleList.Add(uHsn)
         vehicleList.Add(uTsn)
         vehicleList.Add(uFuelName)
@@ -196,7 +190,7 @@ Partial Public Class BradalinMainForm
 
         ' Only category 1 switches the warning symbol on. resetKbaVehicleInformation switches it
         ' back off.
-        If uEnableFuelWarning = 1 Then
+        If uFuelCategory = 1 Then
             imageFuelTypeWarning.Image = My.Resources.Resources.symbol_ghs_170_enabled
         End If
         tbKbaKey.Text = uHsn & " / " & uTsn
@@ -236,7 +230,7 @@ Partial Public Class BradalinMainForm
                 ' MissingHstException.
                 If dt.Rows.Count > 0 Then
                     For Each i In dt.Rows
-                        hstSet.Add(i(0))
+                        missingHstSet.Add(i(0))
                     Next
                 End If
 
@@ -300,13 +294,13 @@ Partial Public Class BradalinMainForm
                 ' cases keep what was narrowed.
                 ResetSuchbaumauswahlFilter(False, True, True, True, True, True)
                 mhsnte.showMessage(MsgBoxStyle.Exclamation, False)
-            Catch mrdbc As exceptions.MissingHstDataException
+            Catch missingHstDataEx As exceptions.MissingHstDataException
                 ResetSuchbaumauswahlFilter(False, True, True, True, True, True)
-                mrdbc.showMessage(MsgBoxStyle.Critical, False)
-            Catch mrdbdte As exceptions.MissingDorsarioDataException
-                mrdbdte.showMessage(MsgBoxStyle.Critical, False)
-            Catch mstae As exceptions.ManualSelectionRequiredException
-                mstae.showMessage(MsgBoxStyle.Exclamation, False)
+                missingHstDataEx.showMessage(MsgBoxStyle.Critical, False)
+            Catch missingDataEx As exceptions.MissingDorsarioDataException
+                missingDataEx.showMessage(MsgBoxStyle.Critical, False)
+            Catch manualSelectionEx As exceptions.ManualSelectionRequiredException
+                manualSelectionEx.showMessage(MsgBoxStyle.Exclamation, False)
             End Try
 
             ' Opens the first list, in this order, that still offers a choice. This step is
@@ -335,7 +329,7 @@ Partial Public Class BradalinMainForm
             cbSonstigeAv2.Enabled = False
             cbSonstigeAv1.Enabled = False
 
-            If hstSet.Count > 0 Then
+            If missingHstSet.Count > 0 Then
                 Dim hste As New exceptions.MissingHstException
                 hste.showMessage(MsgBoxStyle.Exclamation, False)
             End If
@@ -404,16 +398,16 @@ Partial Public Class BradalinMainForm
     End Sub
 
     Private Sub DATKundendienstToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DATKundendienstToolStripMenuItem.Click
-        Dim KdMessage = New FormDatCustomerCare()
-        KdMessage.ShowDialog()
+        Dim customerCareForm = New FormDatCustomerCare()
+        customerCareForm.ShowDialog()
     End Sub
 
-    Private Sub NutzungshinweiseToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemHelpDoc.Click
+    Private Sub menuItemHelpDoc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemHelpDoc.Click
         Dim file As String = System.IO.Path.Combine(mSettingsManager.getDataDir(), "Nutzungshinweise_de.pdf")
         Util.OpenPdfFile("Nutzungshinweise", file, 0, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
     End Sub
 
-    Private Sub HaftungsausschlussToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDisclaimer.Click
+    Private Sub menuDisclaimer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDisclaimer.Click
         Dim file As String = System.IO.Path.Combine(mSettingsManager.getDataDir(), "Haftungsausschluss_de.pdf")
         Util.OpenPdfFile("Haftungsausschluss", file, 0, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
     End Sub

@@ -185,7 +185,7 @@ Partial Public Class BradalinMainForm
 
     Dim rescueCardIdVal As String
 
-    Dim lisencePlateNumber As String
+    Dim licencePlateNumber As String
 
     ''' <summary>
     ''' StreamWriter buffers output, so log text may not reach the file until Flush or Dispose is

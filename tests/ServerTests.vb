@@ -189,7 +189,7 @@ Public Class ServerTests
 	<Fact>
 	Public Sub TypedPlateIsSearchedWithTheFieldsTheUserTyped()
 		Dim w As dorsario.BradalinMainForm = mWindow.Window
-		Dim lSent As FieldInfo = GetType(dorsario.BradalinMainForm).GetField("lisencePlateNumber", BindingFlags.NonPublic Or BindingFlags.Instance)
+		Dim lSent As FieldInfo = GetType(dorsario.BradalinMainForm).GetField("licencePlateNumber", BindingFlags.NonPublic Or BindingFlags.Instance)
 		Try
 			For Each lPlate In {({"B AB 1234", "B  AB1234", "SAMPLE00000000045"}), ({"HH LG 51", "HH LG  51", "SAMPLE00000000051"}), ({"M XY 987", "M XY 987", "SAMPLE00000000050"})}
 				mWindow.OnWindow(Sub()
