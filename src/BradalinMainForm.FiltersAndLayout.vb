@@ -460,7 +460,7 @@ Partial Public Class BradalinMainForm
         Dim lProcessId As String
         Dim selfProcessId As String
         Dim lSelfProcessName As String
-        Dim i As Integer
+        Dim otherInstanceIndex As Integer
 
         lSelfProcessName = Process.GetCurrentProcess.ProcessName
         selfProcessId = Util.GetProcessId(Process.GetCurrentProcess)
@@ -476,26 +476,26 @@ Partial Public Class BradalinMainForm
             If Type.GetType("Mono.Runtime") IsNot Nothing Then
                 lProcesses = Process.GetProcessesByName("mono-sgen").Where(Function(p) Util.GetProcessExecutablePath(p) = GetType(BradalinMainForm).Assembly.Location).ToArray()
             End If
-            i = -1
-            Dim currentProcess As Integer = 0
+            otherInstanceIndex = -1
+            Dim processIndex As Integer = 0
             Util.writeToLog(Util.logMessageAction.LOG, "number of processes=" & lProcesses.Length)
             If lProcesses.Length > 0 Then
                 Try
-                    For currentProcess = 0 To lProcesses.Length - 1
-                        lProcessOwner = Util.GetProcessOwner(lProcesses(currentProcess))
-                        lProcessFullPath = Util.GetProcessExecutablePath(lProcesses(currentProcess))
-                        lProcessId = Util.GetProcessId(lProcesses(currentProcess))
+                    For processIndex = 0 To lProcesses.Length - 1
+                        lProcessOwner = Util.GetProcessOwner(lProcesses(processIndex))
+                        lProcessFullPath = Util.GetProcessExecutablePath(lProcesses(processIndex))
+                        lProcessId = Util.GetProcessId(lProcesses(processIndex))
                         Util.writeToLog(Util.logMessageAction.LOG, "current process name/process path / process id/process user/current user=[" & lSelfProcessName & "/" & lProcessFullPath & "/" & lProcessId & "/" & lProcessOwner & "/" & SystemInformation.UserName & "]")
                         ' Processes whose owner or path cannot be read are skipped, and only the
                         ' first match is kept.
                         If lProcessOwner Is Nothing Or lProcessFullPath Is Nothing Then
                             Continue For
                         End If
-                        If i = -1 Then
+                        If otherInstanceIndex = -1 Then
                             ' The owner test is a case-insensitive substring match on the user
                             ' name, so any owner string containing the current name counts.
                             If lProcessFullPath.ToLower().EndsWith(".exe") And selfProcessId <> lProcessId And lProcessOwner.ToLower().Contains(SystemInformation.UserName.ToLower()) And Not (lProcessFullPath.ToLower().EndsWith("vshost.exe")) Then
-                                i = currentProcess
+                                otherInstanceIndex = processIndex
                             End If
                         End If
                     Next
@@ -503,7 +503,7 @@ Partial Public Class BradalinMainForm
 
                 End Try
             End If
-            If i > -1 Then
+            If otherInstanceIndex > -1 Then
                 isAlreadyStarted = True
                 Dim lMsgBoxResult As MsgBoxResult = MsgBox(My.Resources.BradalinResource.application_instance_running)
                 ' Auto-opening of the list is held off while the other window is restored and
@@ -512,13 +512,13 @@ Partial Public Class BradalinMainForm
                 Dim lAutoOpen As Boolean = CBool(gAutoOpenListbox)
                 gAutoOpenListbox = False
                 Try
-                    If IsIconic(lProcesses(i).MainWindowHandle()) Then
-                        ShowWindow(lProcesses(i).MainWindowHandle(), SHOW_WINDOW.SW_RESTORE)
+                    If IsIconic(lProcesses(otherInstanceIndex).MainWindowHandle()) Then
+                        ShowWindow(lProcesses(otherInstanceIndex).MainWindowHandle(), SHOW_WINDOW.SW_RESTORE)
                     Else
-                        ShowWindow(lProcesses(i).MainWindowHandle(), SHOW_WINDOW.SW_SHOWNORMAL)
+                        ShowWindow(lProcesses(otherInstanceIndex).MainWindowHandle(), SHOW_WINDOW.SW_SHOWNORMAL)
                     End If
 
-                    SetForegroundWindow(lProcesses(i).MainWindowHandle())
+                    SetForegroundWindow(lProcesses(otherInstanceIndex).MainWindowHandle())
 
                 Catch ex As Exception
                     lMsgBoxResult = MsgBox(My.Resources.BradalinResource.application_instance_switch_failed)

@@ -160,7 +160,7 @@ Partial Public Class BradalinMainForm
                     ' The string is negated below and converted to a number. For example, "7"
                     ' deletes files last written before midnight seven days ago. A value that is
                     ' not numeric throws into the general Catch, which ends the application.
-                    Dim minimumSaveTimeSpan As String = mSettingsManager.getSettings.clientSettings.minDaysToDelete.ToString()
+                    Dim minimumSaveTimeSpan As String = mSettingsManager.getSettings.clientSettings.minDaysToDelete
                     If IO.Directory.Exists(folderPath) Then
                         Dim pdfFiles As String() = IO.Directory.GetFiles(folderPath)
                         Dim pdfFile As String
