@@ -28,7 +28,7 @@ Public Class SettingsManager
     Friend Shared mAppEndDate As DateTime
     Friend Shared mAppEndDateWarnOffset As Integer
 
-#Region "Singleton-Construktor"
+#Region "Constructors"
     ''' <summary>
     ''' A relative name, so it is resolved against the current working directory.
     ''' </summary>
