@@ -196,8 +196,8 @@ Public Class FormSettingsDeltaUpdate
 
 
     ''' <summary>
-    ''' Item type for the weekday combo box. The
-    ''' saved weekday comes from the list index, not from _day.
+    ''' Item type for the weekday combo box. The saved weekday comes from the list index, not from
+    ''' _day.
     ''' </summary>
     Private Class WeekdayItem
         Private _day As Integer

@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports System.Resources
 Imports System.Threading
 
